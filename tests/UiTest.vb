@@ -1,0 +1,107 @@
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the program's forms on the test thread as a user does. A timer answers each modal box,
+''' input box and file dialog from a queue of replies, and keeps what each box said.
+''' </summary>
+Public MustInherit Class UiTest
+    Implements IDisposable
+
+    Protected Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+    ''' <summary>A folder of the test's own for data and result files.</summary>
+    Protected ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "d1d" & Guid.NewGuid().ToString("N"))
+    ''' <summary>"caption: text" of each message box met, in order.</summary>
+    Protected ReadOnly Boxes As New List(Of String)
+    ''' <summary>A DialogResult for a message box, a String for an input box or a file dialog.</summary>
+    Private ReadOnly Replies As New Queue(Of Object)
+    Private ReadOnly Ticker As New Timer With {.Interval = 40}
+    Private ReadOnly Answered As New HashSet(Of Form)
+
+    Protected Sub New()
+        Directory.CreateDirectory(Work)
+        AddHandler Ticker.Tick, AddressOf Answer
+        Ticker.Start()
+    End Sub
+
+    ''' <summary>Starts the program as My.Application does: it creates the main form and shows it.
+    ''' Its files then go to the test's own folder.</summary>
+    Protected Function StartMenu(Optional keepFolder As Boolean = False) As Diff1DMenu
+        Diff1DCom.Fm = "" : Diff1DCom.Fy = "" : Diff1DCom.KdataChange = 0
+        Array.Clear(Diff1DCom.UFileA, 0, 7)
+        Dim app As New Global.Diffusion1D.My.MyApplication
+        GetType(Global.Diffusion1D.My.MyApplication).GetMethod("OnCreateMainForm", Hidden).Invoke(app, Nothing)
+        Dim menu = CType(GetType(Global.Diffusion1D.My.MyApplication).GetProperty("MainForm", Hidden).GetValue(app), Diff1DMenu)
+        menu.Show()
+        Pump()
+        If Not keepFolder Then Diff1DCom.DirOpen = Work
+        Return menu
+    End Function
+
+    Protected Sub Reply(ParamArray answers() As Object)
+        For Each a In answers
+            Replies.Enqueue(a)
+        Next
+    End Sub
+
+    Protected Shared Sub Pump(Optional times As Integer = 5)
+        For i = 1 To times
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ''' <summary>The one open form of type T, or Nothing.</summary>
+    Protected Shared Function Find(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().SingleOrDefault()
+    End Function
+
+    ''' <summary>Clicks a menu item as the user does.</summary>
+    Protected Shared Sub Choose(item As MenuItem)
+        item.PerformClick()
+        Pump()
+    End Sub
+
+    Protected Function Data(name As String, text As String) As String
+        Dim p = Path.Combine(Work, name)
+        File.WriteAllText(p, text.Replace(vbCrLf, vbLf).TrimStart(vbLf(0)))
+        Return p
+    End Function
+
+    Private Sub Answer(sender As Object, e As EventArgs)
+        Answered.RemoveWhere(Function(x) Not x.Visible)
+        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToArray()
+            If Not Answered.Add(f) Then Continue For
+            Dim reply = If(Replies.Count > 0, Replies.Dequeue(), Nothing)
+            Dim text = f.GetType().GetField("msgbox_text", Hidden)
+            If text IsNot Nothing Then
+                Boxes.Add(f.Text & ": " & CStr(text.GetValue(f)))
+                f.DialogResult = If(TypeOf reply Is DialogResult, CType(reply, DialogResult), DialogResult.Cancel)
+                Continue For
+            End If
+            Dim owner = f.GetType().GetFields(Hidden).Select(Function(x) x.GetValue(f)).OfType(Of FileDialog)().FirstOrDefault()
+            If owner IsNot Nothing AndAlso TypeOf reply Is String Then
+                CType(GetType(FileDialog).GetField("fileNameComboBox", Hidden).GetValue(owner), ComboBox).Text = CStr(reply)
+                Dim ok = CType(GetType(FileDialog).GetField("openSaveButton", Hidden).GetValue(owner), Button)
+                f.BeginInvoke(New MethodInvoker(AddressOf ok.PerformClick))
+            ElseIf owner Is Nothing AndAlso TypeOf reply Is String Then
+                f.Controls.OfType(Of TextBox)().Single().Text = CStr(reply)
+                f.DialogResult = DialogResult.OK
+            Else
+                Boxes.Add("unexpected " & f.Text)
+                f.DialogResult = DialogResult.Cancel
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ticker.Stop()
+        For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
+            f.Close()
+        Next
+        Pump()
+        Diff1DCom.KdataChange = 0
+        Directory.Delete(Work, True)
+        Assert.Empty(Replies)
+    End Sub
+End Class
