@@ -152,8 +152,8 @@ Module Diff1DCom
             End If
         Next
         '初期濃度データ（メッシュ番号、濃度）
+        ReDim ConcInit(NL, MeshMax)
         If InitData > 0 Then
-            ReDim ConcInit(NL, MeshMax)
             sr.ReadLine() 'コメント行
             For i = 1 To NL
                 sr.ReadLine() ' 層番号
@@ -392,7 +392,7 @@ Module Diff1DCom
         sw.Close()
     End Sub
     ''' <summary>
-    ''' UFileA(0) holds the file to add. If it matches an entry at 2..6, the entries above it shift
+    ''' UFileA(0) holds the file to add. If it matches an entry at 1..6, the entries above it shift
     ''' down one, overwriting the match, so it moves to position 1. Otherwise everything shifts down
     ''' and entry 6 is dropped.
     ''' </summary>
@@ -400,7 +400,7 @@ Module Diff1DCom
         Dim i As Integer
         Dim kadd As Integer
         kadd = 0
-        For i = 2 To 6
+        For i = 1 To 6
             If UFileA(i) = UFileA(0) Then
                 For j = i - 1 To 0 Step -1
                     UFileA(j + 1) = UFileA(j)

@@ -62,6 +62,18 @@ Public MustInherit Class UiTest
         Pump()
     End Sub
 
+    ''' <summary>Opens a submenu as the user does, which raises its Popup.</summary>
+    Protected Shared Sub Open(item As MenuItem)
+        GetType(MenuItem).GetMethod("OnPopup", Hidden).Invoke(item, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Clicks a cell of a grid and types a value into it.</summary>
+    Protected Shared Sub TypeIn(grid As DataGridView, col As Integer, row As Integer, value As String)
+        grid.CurrentCell = grid.Item(col, row)
+        grid.GetType().GetMethod("OnMouseUp", Hidden).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+        grid.Item(col, row).Value = value
+    End Sub
+
     Protected Function Data(name As String, text As String) As String
         Dim p = Path.Combine(Work, name)
         File.WriteAllText(p, text.Replace(vbCrLf, vbLf).TrimStart(vbLf(0)))
