@@ -83,6 +83,48 @@ Public Class DataEntryTests
         Assert.Equal(6, ConcInit.GetUpperBound(1))
     End Sub
 
+    <Fact>
+    Public Sub InitialValuesComeFromResultFile()
+        Dim menu = StartMenu()
+        Dim file = Data("two.dat", TwoLayers)
+        LoadFile(menu, file)
+        Reply(DialogResult.OK)
+        CalcTests.Calc(menu.MenuCalS, file)
+        Choose(menu.MenuFile1)
+        Dim cond = Find(Of Diff1DDat1)()
+        cond.RadioButton13.Checked = True
+        cond.Button1.PerformClick()
+        Dim stages = Find(Of Diff1DDat2)()
+        Reply(Path.Combine(Work, "two.rep"), DialogResult.OK)
+        For k = 1 To 4
+            stages.Button1.PerformClick()
+        Next
+        Assert.Equal("ファイル読み込みＯＫ", Boxes.Last().Split(":"c)(0))
+        Assert.Equal(" .90625", Find(Of Diff1DDat3)().DataGrid1.Item(1, 0).Value)
+        Assert.Equal({1.0F, 0.03125F}, {InitData, ConcInit(2, 4)})
+    End Sub
+
+    <Fact>
+    Public Sub GridCopiesPastesAndUndoesThePaste()
+        Dim menu = StartMenu()
+        LoadFile(menu, Data("one.dat", OneLayer))
+        Choose(menu.MenuFile1)
+        Dim cond = Find(Of Diff1DDat1)()
+        cond.TextBox2.Text = "2"
+        cond.Button1.PerformClick()
+        Dim grid = Find(Of Diff1DDat2)().DataGrid1
+        grid.ClearSelection()
+        grid.Item(2, 0).Selected = True
+        grid.Item(3, 0).Selected = True
+        Find(Of Diff1DDat2)().Button3.PerformClick()
+        Assert.Equal(" 2" & vbTab & " 3", Clipboard.GetText().Trim(vbCr, vbLf))
+        TypeIn(grid, 2, 1, " 0")
+        Find(Of Diff1DDat2)().Button4.PerformClick()
+        Assert.Equal({" 2", " 3"}, {grid.Item(2, 1).Value, grid.Item(3, 1).Value})
+        Find(Of Diff1DDat2)().Button5.PerformClick()
+        Assert.Equal({" 0", " 0"}, {grid.Item(2, 1).Value, grid.Item(3, 1).Value})
+    End Sub
+
     Private Const Expected As String = "プログラム名,Diffusion1D
 入力モデル
 層の数, 2
