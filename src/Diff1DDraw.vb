@@ -168,7 +168,7 @@ Public Class Diff1DDraw
                 Case 2 + 0 * 7                       '3,10, ...層
                     Call Diff1DCom.PaintExe(gr, 4, Color.LightGreen, 0)
                 Case 3 + 0 * 7                       '4,11, ...層
-                    Call Diff1DCom.PaintExe(gr, 8, Color.LightCyan, 0)
+                    Call Diff1DCom.PaintExe(gr, 4, Color.LightCyan, 0)
                 Case 4 + 0 * 7                       '5,12, ...層
                     Call Diff1DCom.PaintExe(gr, 4, Color.LightPink, 0)
                 Case 5 + 0 * 7                       '6,13, ...層
@@ -334,7 +334,6 @@ Public Class Diff1DDraw
         gr.DrawString(s, font2, brush, 20, 40)
         ' Always printed at 600x450, whatever the box size.
         gr.DrawImage(PictureBox1.Image, 20, 60, 600, 450)
-        gr.Dispose()
 
     End Sub
     '*****************************************

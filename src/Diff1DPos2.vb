@@ -907,7 +907,6 @@ Public Class Diff1DPos2
         'イメージを表示
         g.DrawImage(PictureBox1.Image, 20, 80, 750, 450)
 
-        g.Dispose()
     End Sub
     '
     Private Sub Diff1DPos2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -1219,7 +1219,6 @@ Lab999:
 
         ' Prints the image at 765 x 450 whatever its on-screen size.
         gr.DrawImage(PictureBox1.Image, 20, 60, 765, 450)
-        gr.Dispose()
 
 
     End Sub

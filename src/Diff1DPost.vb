@@ -98,6 +98,29 @@ Public Class Diff1DPost
             MsgBox(buf, , "ファイル出力理完了")
         End If
     End Sub
+    ''' <summary>
+    ''' Interface point lines exist only with more than one layer: one label line, then NL - 1
+    ''' value lines.
+    ''' </summary>
+    Private Sub ResLayerBound(ByVal fid2 As IO.StreamReader, ByVal fid1 As IO.StreamWriter, ByVal kind As Integer, ByVal nx As Integer)
+        Dim buf As String
+        Dim d() As String
+        Dim xdk As Single
+        Dim IL As Integer
+
+        If Diff1DCom.NL > 1 Then
+            buf = fid2.ReadLine  '点濃度文字データの出力
+            fid1.WriteLine(buf)
+            For IL = 2 To Diff1DCom.NL
+                buf = fid2.ReadLine
+                d = buf.Split(","c)
+                xdk = CSng(d(1))
+                Diff1DCom.RoundTreat(kind, nx, xdk)
+                buf = d(0) & ",  " & Str(xdk)
+                fid1.WriteLine(buf)
+            Next IL
+        End If
+    End Sub
     '端数処理した解析結果データファイルの作成
     Private Sub ResFileMakeU(ByVal fyy As String, ByVal fxx As String, ByVal kind As Integer, ByVal nx As Integer)
         Dim buf As String = ""
@@ -160,6 +183,7 @@ Public Class Diff1DPost
             Diff1DCom.RoundTreat(kind, nx, xdk)
             buf = d(0) & ",   2,  " & Str(xdk)
             fid1.WriteLine(buf)
+            ResLayerBound(fid2, fid1, kind, nx)
             buf = fid2.ReadLine
             fid1.WriteLine(buf)
             For nm = 1 To 3
@@ -196,10 +220,10 @@ Public Class Diff1DPost
             kk2 = CInt(d(3))
             '二分間隔時間の出力
             If Diff1DCom.Nstep > 1 Then
-                ' With kk1 = 10 and kk2 = 3: L2 = 1, CInt(3.33) = 3, so kk2 becomes 4. When Nstep
-                ' is 1 or less, kk2 keeps the value read from the file.
+                ' With kk1 = 7 and kk2 = 4: L2 = 3 and 7 \ 4 = 1, so kk2 becomes 2 (cycles 4 and
+                ' 7). When Nstep is 1 or less, kk2 keeps the value read from the file.
                 L2 = kk1 Mod kk2
-                kk2 = CInt(kk1 / kk2)
+                kk2 = kk1 \ kk2
                 If L2 > 0 Then kk2 = kk2 + 1
                 buf = fid2.ReadLine
                 fid1.WriteLine(buf)
@@ -250,20 +274,7 @@ Public Class Diff1DPost
                     Diff1DCom.RoundTreat(kind, nx, xdk)  '濃度の端数処理
                     buf = d(0) & ",   2,  " & Str(xdk)
                     fid1.WriteLine(buf)  ' 濃度の端数データ出力
-                    ' Interface point lines exist only with more than one layer: one label line,
-                    ' then NL - 1 value lines.
-                    If Diff1DCom.NL > 1 Then
-                        buf = fid2.ReadLine  '点濃度文字データの出力
-                        fid1.WriteLine(buf)
-                        For IL = 2 To Diff1DCom.NL
-                            buf = fid2.ReadLine
-                            d = buf.Split(","c)
-                            xdk = CSng(d(1))
-                            Diff1DCom.RoundTreat(kind, nx, xdk)
-                            buf = d(0) & ",  " & Str(xdk)
-                            fid1.WriteLine(buf)
-                        Next IL
-                    End If
+                    ResLayerBound(fid2, fid1, kind, nx)
                     buf = fid2.ReadLine
                     fid1.WriteLine(buf)
                 Next nm

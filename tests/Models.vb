@@ -74,4 +74,17 @@ Public Module Models
  2,   .5
  3,   .5
 "
+
+    ''' <summary>Four layers of length 1, the materials alternating.</summary>
+    Public ReadOnly FourLayers As String = TwoLayers.Replace("層の数, 2", "層の数, 4").Replace("   2,   2,   1,   4", "   2,   2,   1,   4
+   3,   1,   1,   4
+   4,   2,   1,   4")
+
+    ''' <summary>The model with its boundary values of 0 raised to .5 and .5 at every mesh to start
+    ''' with, so that no concentration falls below .5.</summary>
+    Public Function Floor(model As String) As String
+        Dim meshes = String.Join(vbLf, Enumerable.Range(1, 4).Select(Function(k) " " & k & ",  .5"))
+        Return model.Replace(",   1,   0,   0", ",   1,   .5,   0").Replace("有無,-1", "有無, 1") &
+            "初期濃度データ（メッシュ番号、濃度）" & vbLf & "層番号, 1" & vbLf & meshes & vbLf & "層番号, 2" & vbLf & meshes & vbLf
+    End Function
 End Module

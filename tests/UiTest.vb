@@ -22,6 +22,7 @@ Public MustInherit Class UiTest
     Protected Sub New()
         Directory.CreateDirectory(Work)
         AddHandler Ticker.Tick, AddressOf Answer
+        AddHandler Application.ThreadException, AddressOf Failed
         Ticker.Start()
     End Sub
 
@@ -56,6 +57,11 @@ Public MustInherit Class UiTest
         Return Application.OpenForms.OfType(Of T)().SingleOrDefault()
     End Function
 
+    ''' <summary>The names of the forms on screen.</summary>
+    Protected Shared Function Shown() As String()
+        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).Select(Function(f) f.GetType().Name).ToArray()
+    End Function
+
     ''' <summary>Clicks a menu item as the user does.</summary>
     Protected Shared Sub Choose(item As MenuItem)
         item.PerformClick()
@@ -79,6 +85,13 @@ Public MustInherit Class UiTest
         File.WriteAllText(p, text.Replace(vbCrLf, vbLf).TrimStart(vbLf(0)))
         Return p
     End Function
+
+    ''' <summary>What a form's event handler threw where no caller could catch it.</summary>
+    Protected ReadOnly Thrown As New List(Of Exception)
+
+    Private Sub Failed(sender As Object, e As Threading.ThreadExceptionEventArgs)
+        Thrown.Add(e.Exception)
+    End Sub
 
     Private Sub Answer(sender As Object, e As EventArgs)
         Answered.RemoveWhere(Function(x) Not x.Visible)
@@ -108,6 +121,7 @@ Public MustInherit Class UiTest
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Ticker.Stop()
+        RemoveHandler Application.ThreadException, AddressOf Failed
         For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
             f.Close()
         Next
@@ -115,5 +129,6 @@ Public MustInherit Class UiTest
         Diff1DCom.KdataChange = 0
         Directory.Delete(Work, True)
         Assert.Empty(Replies)
+        Assert.Empty(Thrown)
     End Sub
 End Class
