@@ -1,21 +1,11 @@
 Public Class AnalDat6Tests
     Inherits UiTest
 
-    ''' <summary>データ → データファイル読み込み, with the path typed into the form.</summary>
-    Private Function Load(menu As Diff1DMenu, file As String) As AnalDat6
-        Choose(menu.MenuFile0)
-        Dim form = Find(Of AnalDat6)()
-        form.TextBox1.Text = file
-        form.Button1.PerformClick()
-        Pump()
-        Return form
-    End Function
-
     <Fact>
     Public Sub LoadPutsModelInMemoryAndFileOnTopOfRecentList()
         Dim menu = StartMenu()
         Dim file = Data("two.dat", TwoLayers)
-        Dim form = Load(menu, file)
+        Dim form = LoadData(menu, file)
         Assert.True(form.IsDisposed)
         Assert.Equal(2, NL)
         Assert.Equal(3.0E-09F, DiffMat(2, 0))
@@ -32,10 +22,10 @@ Public Class AnalDat6Tests
     Public Sub RecentEntryOpensAndReaddingEntryOneLeavesNoDuplicate()
         Dim menu = StartMenu()
         Dim one = Data("one.dat", OneLayer), two = Data("two.dat", TwoLayers)
-        Load(menu, two)
-        Load(menu, one)
+        LoadData(menu, two)
+        LoadData(menu, one)
         Assert.Equal({one, two}, UFileA.Skip(1).Take(2))
-        Load(menu, one)
+        LoadData(menu, one)
         Assert.Equal({one, two, Nothing}, UFileA.Skip(1).Take(3))
         Open(menu.UseFileA)
         Choose(menu.UseFileA2)
@@ -50,7 +40,7 @@ Public Class AnalDat6Tests
     Public Sub UnreadableFileGivesMessageAndFormStays()
         Dim menu = StartMenu()
         Reply(DialogResult.OK, DialogResult.OK)
-        Dim form = Load(menu, Path.Combine(Work, "none.dat"))
+        Dim form = LoadData(menu, Path.Combine(Work, "none.dat"))
         form.TextBox1.Text = Data("bad.dat", "プログラム名,Diffusion1D" & vbLf & "題" & vbLf & "層の数,x")
         form.Button1.PerformClick()
         Assert.Equal({"ファイルエラー: データファイルを読み込めません！", "ファイルエラー: データファイルを読み込めません！"}, Boxes)
@@ -62,23 +52,24 @@ Public Class AnalDat6Tests
     Public Sub SaveKeepsBackupOnlyWithTheOption()
         Dim menu = StartMenu()
         Dim file = Data("one.dat", OneLayer)
-        Load(menu, file)
+        LoadData(menu, file)
         Title = "改題"
         Dim bak = Path.ChangeExtension(file, ".bak")
-        For Each backup In {0, 1}
-            KdataBackup = backup
+        For Each backup In {True, False}
+            Assert.Equal(backup, menu.MenuItem2.Checked)
             Reply(DialogResult.OK)
             Choose(menu.MenuFile2)
             Dim form = Find(Of AnalDat6)()
             Assert.Equal("データファイル保存", form.Label1.Text)
             form.Button1.PerformClick()
             Assert.True(form.IsDisposed)
-            Assert.Equal(backup = 1, IO.File.Exists(bak))
+            Assert.Equal(backup, IO.File.Exists(bak))
+            If backup Then Assert.Equal("一層モデル", IO.File.ReadAllLines(bak)(1))
+            IO.File.Delete(bak)
+            Choose(menu.MenuItem2)
         Next
         Assert.Equal("改題", IO.File.ReadAllLines(file)(1))
-        Assert.Equal("改題", IO.File.ReadAllLines(bak)(1))
         Assert.Equal({"ファイル保存完了: データをファイルへ保存しました。", "ファイル保存完了: データをファイルへ保存しました。"}, Boxes)
-        IO.File.Delete(bak)
         Reply(Path.Combine(Work, "copy.dat"), DialogResult.OK)
         Choose(menu.MenuFile2)
         Dim dialog = Find(Of AnalDat6)()

@@ -1,20 +1,11 @@
 Public Class DataEntryTests
     Inherits UiTest
 
-    Private Function LoadFile(menu As Diff1DMenu, file As String) As AnalDat6
-        Choose(menu.MenuFile0)
-        Dim form = Find(Of AnalDat6)()
-        form.TextBox1.Text = file
-        form.Button1.PerformClick()
-        Return form
-    End Function
-
     <Fact>
     Public Sub ModelEnteredThroughTheFormsIsSavedAndReadBack()
         Dim menu = StartMenu()
         Dim file = Data("model.dat", OneLayer)
-        LoadFile(menu, file)
-        KdataBackup = 0
+        LoadData(menu, file)
         Choose(menu.MenuFile1)
         Dim cond = Find(Of Diff1DDat1)()
         cond.TextBox1.Text = "入力モデル"
@@ -58,7 +49,7 @@ Public Class DataEntryTests
         Assert.Equal(0, KdataChange)
         Dim saved = IO.File.ReadAllText(file)
         Assert.Equal(Expected, saved.Replace(vbCrLf, vbLf))
-        LoadFile(menu, file)
+        LoadData(menu, file)
         Assert.Equal({2, 1}, {NL, NMdiv(2)})
         Assert.Equal(0.2F, ConcInit(2, 2))
     End Sub
@@ -66,7 +57,7 @@ Public Class DataEntryTests
     <Fact>
     Public Sub FileWithoutInitialValuesTakesNewLayerAndMoreMeshes()
         Dim menu = StartMenu()
-        LoadFile(menu, Data("two.dat", TwoLayers.Replace("有無,-1", "有無, 0")))
+        LoadData(menu, Data("two.dat", TwoLayers.Replace("有無,-1", "有無, 0")))
         Choose(menu.MenuFile1)
         Dim cond = Find(Of Diff1DDat1)()
         cond.TextBox2.Text = "3"
@@ -87,7 +78,7 @@ Public Class DataEntryTests
     Public Sub InitialValuesComeFromResultFile()
         Dim menu = StartMenu()
         Dim file = Data("two.dat", TwoLayers)
-        LoadFile(menu, file)
+        LoadData(menu, file)
         Reply(DialogResult.OK)
         CalcTests.Calc(menu.MenuCalS, file)
         Choose(menu.MenuFile1)
@@ -107,7 +98,7 @@ Public Class DataEntryTests
     <Fact>
     Public Sub GridCopiesPastesAndUndoesThePaste()
         Dim menu = StartMenu()
-        LoadFile(menu, Data("one.dat", OneLayer))
+        LoadData(menu, Data("one.dat", OneLayer))
         Choose(menu.MenuFile1)
         Dim cond = Find(Of Diff1DDat1)()
         cond.TextBox2.Text = "2"

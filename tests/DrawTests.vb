@@ -12,9 +12,7 @@ Public Class DrawTests
     <Fact>
     Public Sub StructureOfFourLayersAndOfOneChosenLayerIsDrawn()
         Dim menu = StartMenu()
-        Choose(menu.MenuFile0)
-        Find(Of AnalDat6)().TextBox1.Text = Data("four.dat", FourLayers)
-        Find(Of AnalDat6)().Button1.PerformClick()
+        LoadData(menu, Data("four.dat", FourLayers))
         Choose(menu.MenuFile4)
         Dim draw = Find(Of Diff1DDraw)()
         Assert.Empty(Thrown)

@@ -11,15 +11,6 @@ Public Class PlotTests
         Pump()
     End Sub
 
-    ''' <summary>A result of the calculation that the menu starts.</summary>
-    Private Function Result(menu As Diff1DMenu, name As String, model As String, ParamArray conditions() As String) As String
-        Dim file = Data(name, model)
-        Reply(DialogResult.OK)
-        CalcTests.Calc(If(conditions.Length = 0, menu.MenuCalS, menu.MenuCalT), file)
-        If conditions.Length > 0 Then CalcTests.Conditions(conditions)
-        Return file
-    End Function
-
     <Fact>
     Public Sub TransientResultIsPlottedAtChosenTimeMesh()
         Dim menu = StartMenu()

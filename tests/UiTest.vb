@@ -80,6 +80,26 @@ Public MustInherit Class UiTest
         grid.Item(col, row).Value = value
     End Sub
 
+    ''' <summary>データ → データファイル読み込み, with the path typed into the form, then 設定.</summary>
+    Protected Shared Function LoadData(menu As Diff1DMenu, file As String) As AnalDat6
+        Choose(menu.MenuFile0)
+        Dim form = Find(Of AnalDat6)()
+        form.TextBox1.Text = file
+        form.Button1.PerformClick()
+        Pump()
+        Return form
+    End Function
+
+    ''' <summary>A result of the calculation that the menu starts: steady without conditions,
+    ''' transient with Diff1DCal2's.</summary>
+    Protected Function Result(menu As Diff1DMenu, name As String, model As String, ParamArray conditions() As String) As String
+        Dim file = Data(name, model)
+        Reply(DialogResult.OK)
+        CalcTests.Calc(If(conditions.Length = 0, menu.MenuCalS, menu.MenuCalT), file)
+        If conditions.Length > 0 Then CalcTests.Conditions(conditions)
+        Return file
+    End Function
+
     Protected Function Data(name As String, text As String) As String
         Dim p = Path.Combine(Work, name)
         File.WriteAllText(p, text.Replace(vbCrLf, vbLf).TrimStart(vbLf(0)))
