@@ -946,8 +946,8 @@ Public Class Diff1DPos2
                 Next Iread
                 ' The time is all steps of the finished cycles plus the first Kstep steps of the
                 ' current one. Example: steps of 2 and 3 with Kcycle 3 and Kstep 1 give 2*5+2 =
-                ' 12.
-                TimeP = TimeP * (Kcycle - 1)
+                ' 12. Cycle 0, step 0 is the start, at time 0.
+                TimeP = TimeP * Math.Max(Kcycle - 1, 0)
                 '
                 For Iread = 1 To Kstep Step 1
                     TimeP = TimeP + TimeStep(Iread)

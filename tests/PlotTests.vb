@@ -85,4 +85,25 @@ Public Class PlotTests
         Assert.Null(Find(Of Diff1DPos2)())
         Assert.Equal({"入力エラー: 濃度の分割数は1以上にしてください！", "入力エラー: 指定の時間メッシュ番号がオーバーです！"}, Boxes.Skip(1))
     End Sub
+
+    <Fact>
+    Public Sub CyclicResultIsPlottedAtAWrittenCycleOnly()
+        Dim menu = StartMenu()
+        PlotTests.Post(menu.MenuContour, Result(menu, "cyc.dat", Cyclic, "7", "4", "1E+06"))
+        Dim settings = Find(Of Diff1DPos1)()
+        Assert.Equal({"7", "2"}, {settings.TextBox6.Text, settings.TextBox7.Text})
+        Reply(DialogResult.OK, DialogResult.OK, DialogResult.OK)
+        For Each entry In {({"5", "1"}), ({"4", "3"}), ({"0", "1"})}
+            settings.TextBox6.Text = entry(0)
+            settings.TextBox7.Text = entry(1)
+            settings.Button1.PerformClick()
+        Next
+        Assert.Equal({"入力エラー: 指定のサイクル番号は出力されていません！", "入力エラー: 指定のステップ番号がオーバーです！",
+                     "入力エラー: 指定のステップ番号がオーバーです！"}, Boxes.Skip(1))
+        settings.TextBox7.Text = "0"
+        settings.Button1.PerformClick()
+        Dim plot = Find(Of Diff1DPos2)()
+        Assert.EndsWith("時間＝ 0", plot.Label1.Text)
+        Assert.Equal({0.0F, 1.0F}, {Tu(1), ConcSurf(1)})
+    End Sub
 End Class
