@@ -61,13 +61,33 @@ Public Class PlotTests
         Assert.Equal({7, 1}, {Kcycle, Kstep})
         show.Button4.PerformClick()
         Assert.Equal({4, 2}, {Kcycle, Kstep})
+        show.TextBox1.Text = "0"
+        Reply(DialogResult.OK)
+        show.Button3.PerformClick()
+        Assert.Equal({7, 2}, {Kcycle, Kstep})
         Dim jpg = Path.Combine(Work, "slide.jpg")
         Reply(jpg, DialogResult.Yes, DialogResult.OK)
         show.Button6.PerformClick()
         show.Button7.PerformClick()
         Assert.Equal({"slide.jpg", "slide_0001.jpg", "slide_0002.jpg", "slide_0003.jpg", "slide_0004.jpg"},
                      Directory.GetFiles(Work, "*.jpg").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+        Assert.Equal("動作終了: スライドショーが終了しました！", Boxes(1))
         Assert.Equal("動作終了: スライドのファイル保存が終了しました！", Boxes.Last())
+    End Sub
+
+    <Fact>
+    Public Sub TransientSlideShowRunsThroughEveryTimeMesh()
+        Dim menu = StartMenu()
+        Post(menu.MenuContourS, Result(menu, "two.dat", TwoLayers, "1E+09", "4", "1E+06"))
+        Find(Of Diff1DPos1)().Button1.PerformClick()
+        Dim show = Find(Of Diff1DPos3)()
+        show.Button5.PerformClick()
+        Assert.Equal(1, Ktime)
+        show.TextBox1.Text = "0"
+        Reply(DialogResult.OK)
+        show.Button3.PerformClick()
+        Assert.Equal(4, Ktime)
+        Assert.Equal(Val(IO.File.ReadAllLines(Path.Combine(Work, "two.rep")).Last(Function(l) l.StartsWith("  層")).Split(","c)(1)), ConcLB(2), 6)
     End Sub
 
     <Fact>
