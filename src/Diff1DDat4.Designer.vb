@@ -79,6 +79,7 @@ Partial Class Diff1DDat4
         '
         'DataGrid1
         '
+        Me.DataGrid1.AllowUserToAddRows = False
         Me.DataGrid1.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.ColumnHeader
         DataGridViewCellStyle1.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
         DataGridViewCellStyle1.BackColor = System.Drawing.SystemColors.Control

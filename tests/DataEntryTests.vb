@@ -19,7 +19,10 @@ Public Class DataEntryTests
         Clipboard.SetText("2" & vbTab & "1" & vbTab & "2" & vbCrLf)
         TypeIn(grid, 1, 1, " 1")
         stages.Button4.PerformClick()
+        ' Enter in the last row, as a user leaves the cell; the next table still shows both materials.
+        grid.GetType().GetMethod("ProcessDataGridViewKey", Hidden).Invoke(grid, {New KeyEventArgs(Keys.Enter)})
         stages.Button1.PerformClick()
+        Assert.Equal({" 1", " 2"}, {grid.Item(0, 0).Value, grid.Item(0, 1).Value})
         TypeIn(grid, 1, 1, "1")
         stages.Button1.PerformClick()
         Assert.Equal("ステップ時間の入力", stages.Label1.Text)
