@@ -943,6 +943,7 @@ Public Class Diff1DCal3
         ap.Clear(System.Drawing.Color.White)
         ap.DrawString(ast, afont, abrush, 1.0F, 1.0F)
         ap.Dispose()
+        afont.Dispose()
 
     End Sub
     ''' <summary>
@@ -1356,6 +1357,7 @@ Public Class Diff1DCal3
                 zmsg3 = "計算実行エラー"
                 MsgBox("変数番号" + LTrim(Str(k1)) + "で" _
                         + "ピボット変数が０になりました。", , zmsg3)
+                SwK.Close()
                 End
             End If
             For maf = 2 To istt
@@ -1880,10 +1882,10 @@ Public Class Diff1DCal3
                             End If
                             If timexx > 0.999# * tspan Then timexx = tspan
                         End If
-                        For k = 1 To Nall
-                            TUx(k) = Tu(k)
-                        Next
                     End If
+                    For k = 1 To Nall
+                        TUx(k) = Tu(k)
+                    Next
 
                     For k = 1 To NL
                         ConcLBx(k) = ConcLB(k)

@@ -50,122 +50,125 @@ Module Diff1DCom
         Dim i, j As Integer
         Dim sr As IO.StreamReader = New IO.StreamReader(fxx)
         Dim str1() As String
-        'それぞれ読込後に初期セット
-        'ヘッダー行１
-        str1 = sr.ReadLine.Split(",")
-        If str1(0) <> "プログラム名" Then
-            MsgBox("本ソフトのUTF-8データファイルとは違います！", , "データエラー")
-            sr.Close()
-            Exit Sub
-        End If
-        ' The first field identifies the file type. The second field tells apart data from related
-        ' programs using the same layout.
-        If str1(1) <> "Diffusion1D" Then '2番目の要素で類似ソフトを区別可能
-            MsgBox("データファイルが違います！", , "データエラー")
-            sr.Close()
-            Exit Sub
-        End If
-        'ヘッダー行２
-        Title = sr.ReadLine
-        '層の数
-        str1 = sr.ReadLine.Split(",")
-        ' Each count below must be read before its ReDim. Layer and step arrays are sized with an
-        ' unused slot 0.
-        NL = str1(1) : ReDim Mesh(NL), NumMat(NL), Rlength(NL)
-        '材料データ数
-        str1 = sr.ReadLine.Split(",")
-        Nmat = str1(1) : ReDim NMdiv(Nmat)
-        '境界条件のステップ数
-        str1 = sr.ReadLine.Split(",")
-        Nstep = str1(1) : ReDim TimeStep(Nstep)
-        ReDim KindBoundL(Nstep), BoundDataL(Nstep, 2)
-        ReDim KindBoundR(Nstep), BoundDataR(Nstep, 2)
-        '構造の幅（作画用）
-        str1 = sr.ReadLine.Split(",")
-        WidthL = str1(1)
-        '初期値データの有無
-        str1 = sr.ReadLine.Split(",")
-        InitData = str1(1)
-        '各層の形状データ（層番号、材料番号、長さ、分割メッシュ数）
-        sr.ReadLine() 'コメント行
-        For i = 1 To NL
+        Try
+            'それぞれ読込後に初期セット
+            'ヘッダー行１
             str1 = sr.ReadLine.Split(",")
-            NumMat(i) = str1(1)
-            Rlength(i) = str1(2)
-            Mesh(i) = str1(3)
-        Next
-        '各材料の物性区分数（材料番号、区分数)
-        sr.ReadLine() 'コメント行
-        NMdivMax = 0 '材料物性の最大区分数（配列用）
-        For i = 1 To Nmat
-            str1 = sr.ReadLine.Split(",")
-            NMdiv(i) = str1(1)
-            If NMdiv(i) > NMdivMax Then NMdivMax = NMdiv(i)
-        Next
-        ' Sized by the largest division count so every material fits. For example, counts 2 and 5
-        ' give a second dimension of 0..5.
-        ReDim ConcMat(Nmat, NMdivMax), DiffMat(Nmat, NMdivMax)
-        '各材料の物性データ
-        sr.ReadLine() 'コメント行
-        For i = 1 To Nmat
-            sr.ReadLine() ' 材料番号
-            sr.ReadLine() 'コメント行
-            ' Each material has NMdiv(i)+1 property rows, numbered 0 to NMdiv(i).
-            For j = 0 To NMdiv(i)
-                str1 = sr.ReadLine.Split(",")
-                ConcMat(i, j) = str1(1)
-                DiffMat(i, j) = str1(2)
-            Next
-        Next
-        '境界条件のステップ時間（ステップ番号、時間）
-        If Nstep > 1 Then
-            sr.ReadLine() 'コメント行
-            For i = 1 To Nstep
-                str1 = sr.ReadLine.Split(",")
-                TimeStep(i) = str1(1)
-            Next
-        End If
-        '両端境界のデータ
-        sr.ReadLine() 'コメント行
-        For i = 1 To 2 '左端、右端の順
-            sr.ReadLine() ' 境界番号
-            sr.ReadLine() 'コメント行
-            For j = 1 To Nstep 'ステップ
-                str1 = sr.ReadLine.Split(",")
-                If i = 1 Then
-                    KindBoundL(j) = str1(1)
-                    BoundDataL(j, 1) = str1(2)
-                    BoundDataL(j, 2) = str1(3)
-                Else
-                    KindBoundR(j) = str1(1)
-                    BoundDataR(j, 1) = str1(2)
-                    BoundDataR(j, 2) = str1(3)
-                End If
-            Next
-        Next
-        'メッシュの最大数（配列用）
-        For i = 1 To NL
-            If i = 1 Then
-                MeshMax = Mesh(i)
-            Else
-                If Mesh(i) > MeshMax Then MeshMax = Mesh(i)
+            If str1(0) <> "プログラム名" Then
+                MsgBox("本ソフトのUTF-8データファイルとは違います！", , "データエラー")
+                sr.Close()
+                Exit Sub
             End If
-        Next
-        '初期濃度データ（メッシュ番号、濃度）
-        ReDim ConcInit(NL, MeshMax)
-        If InitData > 0 Then
+            ' The first field identifies the file type. The second field tells apart data from related
+            ' programs using the same layout.
+            If str1(1) <> "Diffusion1D" Then '2番目の要素で類似ソフトを区別可能
+                MsgBox("データファイルが違います！", , "データエラー")
+                sr.Close()
+                Exit Sub
+            End If
+            'ヘッダー行２
+            Title = sr.ReadLine
+            '層の数
+            str1 = sr.ReadLine.Split(",")
+            ' Each count below must be read before its ReDim. Layer and step arrays are sized with an
+            ' unused slot 0.
+            NL = str1(1) : ReDim Mesh(NL), NumMat(NL), Rlength(NL)
+            '材料データ数
+            str1 = sr.ReadLine.Split(",")
+            Nmat = str1(1) : ReDim NMdiv(Nmat)
+            '境界条件のステップ数
+            str1 = sr.ReadLine.Split(",")
+            Nstep = str1(1) : ReDim TimeStep(Nstep)
+            ReDim KindBoundL(Nstep), BoundDataL(Nstep, 2)
+            ReDim KindBoundR(Nstep), BoundDataR(Nstep, 2)
+            '構造の幅（作画用）
+            str1 = sr.ReadLine.Split(",")
+            WidthL = str1(1)
+            '初期値データの有無
+            str1 = sr.ReadLine.Split(",")
+            InitData = str1(1)
+            '各層の形状データ（層番号、材料番号、長さ、分割メッシュ数）
             sr.ReadLine() 'コメント行
             For i = 1 To NL
-                sr.ReadLine() ' 層番号
-                For j = 1 To Mesh(i)
-                    str1 = sr.ReadLine.Split(",")
-                    ConcInit(i, j) = str1(1)
-                Next
-                ' Slot 0 repeats mesh 1, so lookups at index 0 get the first mesh value.
-                ConcInit(i, 0) = ConcInit(i, 1)
+                str1 = sr.ReadLine.Split(",")
+                NumMat(i) = str1(1)
+                Rlength(i) = str1(2)
+                Mesh(i) = str1(3)
             Next
-        End If
-        sr.Close()
+            '各材料の物性区分数（材料番号、区分数)
+            sr.ReadLine() 'コメント行
+            NMdivMax = 0 '材料物性の最大区分数（配列用）
+            For i = 1 To Nmat
+                str1 = sr.ReadLine.Split(",")
+                NMdiv(i) = str1(1)
+                If NMdiv(i) > NMdivMax Then NMdivMax = NMdiv(i)
+            Next
+            ' Sized by the largest division count so every material fits. For example, counts 2 and 5
+            ' give a second dimension of 0..5.
+            ReDim ConcMat(Nmat, NMdivMax), DiffMat(Nmat, NMdivMax)
+            '各材料の物性データ
+            sr.ReadLine() 'コメント行
+            For i = 1 To Nmat
+                sr.ReadLine() ' 材料番号
+                sr.ReadLine() 'コメント行
+                ' Each material has NMdiv(i)+1 property rows, numbered 0 to NMdiv(i).
+                For j = 0 To NMdiv(i)
+                    str1 = sr.ReadLine.Split(",")
+                    ConcMat(i, j) = str1(1)
+                    DiffMat(i, j) = str1(2)
+                Next
+            Next
+            '境界条件のステップ時間（ステップ番号、時間）
+            If Nstep > 1 Then
+                sr.ReadLine() 'コメント行
+                For i = 1 To Nstep
+                    str1 = sr.ReadLine.Split(",")
+                    TimeStep(i) = str1(1)
+                Next
+            End If
+            '両端境界のデータ
+            sr.ReadLine() 'コメント行
+            For i = 1 To 2 '左端、右端の順
+                sr.ReadLine() ' 境界番号
+                sr.ReadLine() 'コメント行
+                For j = 1 To Nstep 'ステップ
+                    str1 = sr.ReadLine.Split(",")
+                    If i = 1 Then
+                        KindBoundL(j) = str1(1)
+                        BoundDataL(j, 1) = str1(2)
+                        BoundDataL(j, 2) = str1(3)
+                    Else
+                        KindBoundR(j) = str1(1)
+                        BoundDataR(j, 1) = str1(2)
+                        BoundDataR(j, 2) = str1(3)
+                    End If
+                Next
+            Next
+            'メッシュの最大数（配列用）
+            For i = 1 To NL
+                If i = 1 Then
+                    MeshMax = Mesh(i)
+                Else
+                    If Mesh(i) > MeshMax Then MeshMax = Mesh(i)
+                End If
+            Next
+            '初期濃度データ（メッシュ番号、濃度）
+            ReDim ConcInit(NL, MeshMax)
+            If InitData > 0 Then
+                sr.ReadLine() 'コメント行
+                For i = 1 To NL
+                    sr.ReadLine() ' 層番号
+                    For j = 1 To Mesh(i)
+                        str1 = sr.ReadLine.Split(",")
+                        ConcInit(i, j) = str1(1)
+                    Next
+                    ' Slot 0 repeats mesh 1, so lookups at index 0 get the first mesh value.
+                    ConcInit(i, 0) = ConcInit(i, 1)
+                Next
+            End If
+        Finally
+            sr.Close()
+        End Try
     End Sub
     Public Sub DfileOutU(fxx As String) 'データファイル出力
         Dim ax As String
@@ -302,6 +305,7 @@ Module Diff1DCom
             a(i - 1).Y = Ydraw(i)
         Next
         gr.FillPolygon(b, a)
+        b.Dispose()
         If kind > 0 Then
             gr.DrawPolygon(Pens.Black, a) '黒色の輪郭線
         End If

@@ -25,9 +25,9 @@ Public Class Diff1DDat2
     Dim Kchange As Integer
     Dim KStage As Integer
     ''' <summary>
-    ''' Stage in which the last paste was made.
+    ''' Stage in which the last paste was made, or -1 before any paste.
     ''' </summary>
-    Dim KStageP As Integer
+    Dim KStageP As Integer = -1
 
     ''' <summary>
     ''' This is the table bound to the grid, and the Store routines read it. Each Disp routine
@@ -138,8 +138,8 @@ Public Class Diff1DDat2
 
         Dim ip As Integer, ie As Integer
 
-        ' DataBuf has the shape of the stage it was taken in, so an undo in another stage is
-        ' refused.
+        ' DataBuf has the shape of the stage it was taken in, so an undo in another stage, or
+        ' before any paste, is refused.
         If (KStage <> KStageP) Then
             MsgBox("貼り付けたデータ種類が異なります！", MsgBoxStyle.OkOnly, "操作エラー")
             Exit Sub
@@ -266,7 +266,13 @@ Public Class Diff1DDat2
             Dim istepb As Integer
             Dim kerr As Integer
             ' This also sets Mstat from the file, which decides below whether any prompt is shown.
-            TfileSpec(cesc, nest, ncyst, idcycleb, nstepb)
+            Try
+                TfileSpec(cesc, nest, ncyst, idcycleb, nstepb)
+            Catch
+                MsgBox("結果ファイルの読み込みに失敗しました！", MsgBoxStyle.OkOnly, "ファイル読み込みエラー")
+                kh = 1
+                Exit Sub
+            End Try
 
 
             If (Mstat > 0) Then
@@ -551,9 +557,9 @@ Public Class Diff1DDat2
         If clipdt.GetDataPresent(DataFormats.Text) = False Then
             MsgBox("クリップボードのデータ形式が違います！", MsgBoxStyle.OkOnly, "データエラー")
         Else
-            ' Line feeds are dropped and rows are split on carriage returns, so CRLF and CR text
-            ' both work. Cells are split on tab or comma.
-            csv = Clipboard.GetText().Replace(vbLf, "").Split(carray1)
+            ' CRLF and lone LF become CR and rows are split on it, so CRLF, CR and LF text all
+            ' work. Cells are split on tab or comma.
+            csv = Clipboard.GetText().Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(carray1)
             imax = csv.Length
             ' Text ending in a line break leaves an empty last row, which is not pasted. Empty
             ' clipboard text leaves imax at 0 and pastes nothing.
@@ -752,79 +758,81 @@ Public Class Diff1DDat2
         Dim lstrb() As String
         Dim SR As IO.StreamReader
         SR = New IO.StreamReader(fxx)
+        Try
 
-        '  ヘッダー行
+            '  ヘッダー行
 
-        fstrb = SR.ReadLine()
-        '  解析モデル行
-        fstrb = SR.ReadLine()
-        '  層数行
-        fstrb = SR.ReadLine()
-        '  定常解析区分行
-        fstrb = SR.ReadLine()
-        '  サイクル情報行
+            fstrb = SR.ReadLine()
+            '  解析モデル行
+            fstrb = SR.ReadLine()
+            '  層数行
+            fstrb = SR.ReadLine()
+            '  定常解析区分行
+            fstrb = SR.ReadLine()
+            '  サイクル情報行
 
-        If (Mstat > 0) Then
-            If (ntimeb > 0) Then
-                ' If the block is never found, ReadLine returns Nothing at end of file and Split
-                ' throws, which the caller reports as a read failure.
-                Do
-                    fstrb = SR.ReadLine()
-                    lstrb = fstrb.Split(",")
-                    fstrb = lstrb(0)
-                    If (fstrb = "＜時間メッシュ番号、時間＞") Then
-                        ixs = lstrb(1)
+            If (Mstat > 0) Then
+                If (ntimeb > 0) Then
+                    ' If the block is never found, ReadLine returns Nothing at end of file and Split
+                    ' throws, which the caller reports as a read failure.
+                    Do
+                        fstrb = SR.ReadLine()
+                        lstrb = fstrb.Split(",")
+                        fstrb = lstrb(0)
+                        If (fstrb = "＜時間メッシュ番号、時間＞") Then
+                            ixs = lstrb(1)
 
-                        If (ixs = itime) Then
-                            Exit Do
+                            If (ixs = itime) Then
+                                Exit Do
+                            End If
                         End If
-                    End If
 
-                Loop
+                    Loop
+                Else
+                    Do
+                        fstrb = SR.ReadLine()
+                        lstrb = fstrb.Split(",")
+                        fstrb = lstrb(0)
+                        If (fstrb = "＜サイクル番号、ステップ番号、時間＞") Then
+                            ixs = lstrb(1)
+                            nx = lstrb(2)
+
+                            ' A cycle of 0 takes the first cycle block.
+                            If (icycle = 0) Then
+                                Exit Do
+                            ElseIf (ixs = icycle And nx = istep) Then
+                                Exit Do
+                            End If
+                        End If
+                    Loop
+                End If
             Else
-                Do
-                    fstrb = SR.ReadLine()
-                    lstrb = fstrb.Split(",")
-                    fstrb = lstrb(0)
-                    If (fstrb = "＜サイクル番号、ステップ番号、時間＞") Then
-                        ixs = lstrb(1)
-                        nx = lstrb(2)
+                fstrb = SR.ReadLine()
 
-                        ' A cycle of 0 takes the first cycle block.
-                        If (icycle = 0) Then
-                            Exit Do
-                        ElseIf (ixs = icycle And nx = istep) Then
-                            Exit Do
-                        End If
-                    End If
-                Loop
             End If
-        Else
+
+            '  節点コメント行
+
             fstrb = SR.ReadLine()
-
-        End If
-
-        '  節点コメント行
-
-        fstrb = SR.ReadLine()
-        '  節点座標データ
-        For ix = 1 To NL
-            fstrb = SR.ReadLine()
-            lstrb = fstrb.Split(",")
-            ixs = lstrb(1)
-            '  要素コメント
-            fstrb = SR.ReadLine()
-            For iz = 1 To Mesh(ix)
-
+            '  節点座標データ
+            For ix = 1 To NL
                 fstrb = SR.ReadLine()
                 lstrb = fstrb.Split(",")
-                ' The implicit string-to-number conversion throws on non-numeric text, and the
-                ' caller reports that as a read failure.
-                ConcInit(ix, iz) = lstrb(1)
-            Next iz
-        Next ix
+                ixs = lstrb(1)
+                '  要素コメント
+                fstrb = SR.ReadLine()
+                For iz = 1 To Mesh(ix)
 
-        SR.Close()
+                    fstrb = SR.ReadLine()
+                    lstrb = fstrb.Split(",")
+                    ' The implicit string-to-number conversion throws on non-numeric text, and the
+                    ' caller reports that as a read failure.
+                    ConcInit(ix, iz) = lstrb(1)
+                Next iz
+            Next ix
+        Finally
+            SR.Close()
+        End Try
 
     End Sub
 
@@ -837,35 +845,38 @@ Public Class Diff1DDat2
         ntimeb = 0
 
         SR = New IO.StreamReader(fxx)
+        Try
 
-        '  ヘッダー行
+            '  ヘッダー行
 
-        fstrb = SR.ReadLine()
-        '  解析モデル行
-        fstrb = SR.ReadLine()
-        '  層数行
-        fstrb = SR.ReadLine()
-        '  定常解析区分行
-        fstrb = SR.ReadLine()
-        ssdelim2 = fstrb.Split(",")
-        Mstat = ssdelim2(1)
-        '  サイクル情報行
-
-        If (Mstat > 0) Then
+            fstrb = SR.ReadLine()
+            '  解析モデル行
+            fstrb = SR.ReadLine()
+            '  層数行
+            fstrb = SR.ReadLine()
+            '  定常解析区分行
             fstrb = SR.ReadLine()
             ssdelim2 = fstrb.Split(",")
-            If (ssdelim2(0) = "計算打切り時間") Then
-                Dim endtime As Single = ssdelim2(1)
-                ntimeb = ssdelim2(3)
-            Else
-                ncycleb = ssdelim2(1)
-                idcycleb = ssdelim2(3)
+            Mstat = ssdelim2(1)
+            '  サイクル情報行
+
+            If (Mstat > 0) Then
                 fstrb = SR.ReadLine()
                 ssdelim2 = fstrb.Split(",")
-                nstepb = ssdelim2(1)
+                If (ssdelim2(0) = "計算打切り時間") Then
+                    Dim endtime As Single = ssdelim2(1)
+                    ntimeb = ssdelim2(3)
+                Else
+                    ncycleb = ssdelim2(1)
+                    idcycleb = ssdelim2(3)
+                    fstrb = SR.ReadLine()
+                    ssdelim2 = fstrb.Split(",")
+                    nstepb = ssdelim2(1)
+                End If
             End If
-        End If
-        SR.Close()
+        Finally
+            SR.Close()
+        End Try
     End Sub
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim kh As Integer
@@ -998,6 +1009,8 @@ Public Class Diff1DDat2
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         PasteTreat()
+        KdataChange = 1
+        Kchange = 1
     End Sub
 
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click

@@ -81,12 +81,12 @@ Public Class Diff1DDat3
 
         'Copy data is divided into line
 
-        CopyBuf = Clipboard.GetText.Replace(vbLf, "").Split(Delimiters1)
+        CopyBuf = Clipboard.GetText.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(Delimiters1)
         j0 = CopyBuf.Length
 
         ' Spreadsheet text ends with a line break, so the split leaves an empty last entry, which
-        ' is dropped. LF was already removed, so CRLF lines split on CR alone. An empty clipboard
-        ' gives j0 = 0 and nothing is pasted.
+        ' is dropped. CRLF and LF were already made CR, so all lines split on CR alone. An empty
+        ' clipboard gives j0 = 0 and nothing is pasted.
         If CopyBuf(j0 - 1) = "" Then
             j0 = j0 - 1
         End If
@@ -219,6 +219,7 @@ Public Class Diff1DDat3
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
         Call PasteTreat()
+        KdataChange = 1
 
     End Sub
 

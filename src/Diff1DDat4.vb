@@ -65,9 +65,9 @@ Public Class Diff1DDat4
             Exit Sub
         End If
 
-        ' Line feeds are removed first so CRLF and lone CR breaks both split on the CR character;
-        ' a trailing break leaves an empty last line, dropped below.
-        Lines = Clipboard.GetText.Replace(vbLf, "").Split(LF)
+        ' CRLF and lone LF are made CR first so CRLF, CR and LF breaks all split on the CR
+        ' character; a trailing break leaves an empty last line, dropped below.
+        Lines = Clipboard.GetText.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(LF)
 
         KD2 = Lines.Length '貼り付けデータ行数
         If Lines(KD2 - 1) = "" Then
@@ -163,6 +163,8 @@ GoTo 100
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         PasteTreat()
+        KdataChange = 1
+        Kchange = 1
 
     End Sub
 

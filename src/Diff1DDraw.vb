@@ -72,6 +72,7 @@ Public Class Diff1DDraw
         Call DrawAreaSet()
 
         '画像ビットマップの設定
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
 
         '作画　
@@ -191,6 +192,8 @@ Public Class Diff1DDraw
             Next i
             Xf = Xf + Diff1DCom.Rlength(K)
         Next K
+        fo.Dispose()
+        br.Dispose()
         '作画による待ち状態に応じる
         Application.DoEvents()
     End Sub
@@ -228,6 +231,7 @@ Public Class Diff1DDraw
         If e.Button = MouseButtons.Middle AndAlso (e.X > 0 And e.Y > 0) AndAlso (e.X < PictureBox1.Width And e.Y < PictureBox1.Height) Then
 
             Xm0 = e.X : Ym0 = e.Y
+            Xm1 = e.X : Ym1 = e.Y
 
         End If
     End Sub
@@ -334,6 +338,9 @@ Public Class Diff1DDraw
         gr.DrawString(s, font2, brush, 20, 40)
         ' Always printed at 600x450, whatever the box size.
         gr.DrawImage(PictureBox1.Image, 20, 60, 600, 450)
+        font1.Dispose()
+        font2.Dispose()
+        brush.Dispose()
 
     End Sub
     '*****************************************
@@ -373,6 +380,7 @@ Public Class Diff1DDraw
         ' margin on the right and bottom.
         PictureBox1.Size = New Size(ClientSize.Width - 184, ClientSize.Height - 94)
         ' The bitmap must match the box, because DrawAreaSet takes its limits from the box size.
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         PictureBox1.Image = PicImage
         Dim gp As Graphics = Graphics.FromImage(PictureBox1.Image)

@@ -12,10 +12,14 @@ Public Class Diff1DMenu
     End Sub
 
     ''' <summary>
-    ''' Opens recent-file slot i (1 to 6) in read mode. Unlike the load menu, this skips
-    ''' DataStoreCheck.
+    ''' Opens recent-file slot i (1 to 6) in read mode, after the same DataStoreCheck as the load
+    ''' menu.
     ''' </summary>
     Private Sub UFileAOpen(ByVal i As Integer)
+        Dim kend As Integer
+        Call DataStoreCheck(kend)
+        If kend = 7 Then Exit Sub
+
         Fm = UFileA(i)
         ' InOut is shared state read by AnalDat6, so it must be set before that form is created.
         InOut = 0

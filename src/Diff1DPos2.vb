@@ -466,6 +466,7 @@ Public Class Diff1DPos2
                         Call SectDraw(gr, Xsectold, Xsect, yi, yj, colorD)
                     End If
                 End If
+                objPen.Dispose()
             Next k
         End If
     End Sub
@@ -803,6 +804,7 @@ Public Class Diff1DPos2
         End If
         '
         Call DrawAreaSet()
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         Call InitDrawExe()
     End Sub
@@ -812,6 +814,8 @@ Public Class Diff1DPos2
             If e.X > 0 And e.Y > 0 And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
                 Xm0 = e.X
                 Ym0 = e.Y
+                Xm1 = e.X
+                Ym1 = e.Y
             End If
         End If
     End Sub
@@ -972,6 +976,7 @@ Public Class Diff1DPos2
         PictureBox1.Size = New Size(ClientSize.Width - 184, ClientSize.Height - 114)
         ' A new bitmap is needed because the picture size changed. Zoom and pan are reset because
         ' it is drawn at scale 1.
+        PicImage.Dispose()
         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
         PictureBox1.Image = PicImage
         '

@@ -429,6 +429,7 @@ Lab100:
                 xold = Xbuf(1) : xdivold = Xbuf(2)
                 SectDraw(gr, xold, xdivold, yi, yj, colorx)
             End If
+            gpen.Dispose()
         Next
 
 Lab999:
@@ -900,6 +901,7 @@ Lab999:
                     Loop
                 End If
 
+                PicImage.Dispose()
                 PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                 PictureBox1.Image = PicImage
                 Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -938,6 +940,7 @@ Lab999:
                             Loop
                         End If
 
+                        PicImage.Dispose()
                         PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
                         PictureBox1.Image = PicImage
                         Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -1004,6 +1007,7 @@ Lab30:
         ' kc stays 0 at the first slide, so nothing is read or redrawn.
         If kc > 0 Then
 
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -1045,6 +1049,7 @@ Lab30:
 
         If kc > 0 Then
 
+            PicImage.Dispose()
             PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
             PictureBox1.Image = PicImage
             Dim gr As Graphics = Graphics.FromImage(PictureBox1.Image)
@@ -1073,9 +1078,9 @@ Lab30:
 
         Fx = SaveFileDialog1.FileName
 
-        ' KfileOK is set only by FileOk. Fx has already taken the dialog's FileName even when the
-        ' dialog was cancelled.
+        ' KfileOK is set only by FileOk. A cancelled dialog leaves Fx empty, so no save follows.
         If KfileOK = 0 Then
+            Fx = ""
             MsgBox("保存ファイル設定が未実施です！", MsgBoxStyle.OkOnly, "ファイル設定エラー")
             Exit Sub
         End If
@@ -1099,6 +1104,8 @@ Lab30:
         ' An unset Fx is Nothing, which VB string comparison treats as equal to "".
         If Fx = "" Then
             MsgBox("保存ファイルが設定されていませｎ！", MsgBoxStyle.OkOnly, "保存ファイルエラー")
+            gr.Dispose()
+            draw.Dispose()
             Exit Sub
         Else
             FileName(Fx, s1)
@@ -1166,6 +1173,7 @@ Lab30:
                 End If
             Next
         End If
+Lab999:
         sr.Close()
 
         Fx = s1 + ".jpg"
@@ -1175,11 +1183,13 @@ Lab30:
         Button1.Enabled = True
         Button1.Visible = True
 
-        MsgBox("スライドのファイル保存が終了しました！", MsgBoxStyle.OkOnly, "動作終了")
+        If kh = 0 Then MsgBox("スライドのファイル保存が終了しました！", MsgBoxStyle.OkOnly, "動作終了")
 
         gr.Dispose()
-
-Lab999:
+        draw.Dispose()
+        ' The screen shows the last saved slide, which the shared data now hold.
+        Ktime = Ntime
+        InitDrawExe()
 
     End Sub
 

@@ -13,7 +13,12 @@ Public Class Diff1DPost
 
         Do
             buf = fid1.ReadLine
-        Loop Until buf = "＜最低・最高濃度データ＞"
+        Loop Until buf = "＜最低・最高濃度データ＞" Or buf Is Nothing
+        If buf Is Nothing Then
+            fid1.Close()
+            MsgBox("結果データファイルを読み込めません！", , "ファイルエラー")
+            Exit Sub
+        End If
         Diff1DCom.CalcRes = Diff1DCom.CalcRes & Diff1DCom.Cr & buf
 
 
@@ -50,7 +55,12 @@ Public Class Diff1DPost
         fid1 = New IO.StreamReader(Diff1DCom.Fy)
         Do
             buf = fid1.ReadLine
-        Loop Until buf = "＜最低・最高濃度データ＞"
+        Loop Until buf = "＜最低・最高濃度データ＞" Or buf Is Nothing
+        If buf Is Nothing Then
+            fid1.Close()
+            MsgBox("結果データファイルを読み込めません！", , "ファイルエラー")
+            Exit Sub
+        End If
         '
         buf = fid1.ReadLine
         buf = fid1.ReadLine
@@ -62,6 +72,8 @@ Public Class Diff1DPost
         fid1.Close()
         '
         xdk1 = xdk1 * xdk
+        ' A lowest concentration of 0 has no magnitude, so it takes the unit xdk itself.
+        If xdk1 = 0 Then xdk1 = xdk
         '１０のべき乗指数、下部桁数設定
         Diff1DCom.RoundPrep(kind, nx, xdk1)
 
@@ -138,176 +150,179 @@ Public Class Diff1DPost
         ' parsed as the wrong records.
         fid2 = New IO.StreamReader(fyy)   '出力ファイル
         fid1 = New IO.StreamWriter(fxx)  ' 作業ファイル
-        '
-        Do
-            buf = fid2.ReadLine
-            fid1.WriteLine(buf)
-            d = buf.Split(","c)
-            buf1 = d(0)
-        Loop Until buf1 = "［入力データファイル］"
-        '
-        '
-        If Diff1DCom.Mstat = 0 Then
+        Try
             '
-            '====================== 定常の場合 ============================
+            Do
+                buf = fid2.ReadLine
+                fid1.WriteLine(buf)
+                d = buf.Split(","c)
+                buf1 = d(0)
+            Loop Until buf1 = "［入力データファイル］"
             '
-            buf = fid2.ReadLine
-            fid1.WriteLine(buf)
-            buf = fid2.ReadLine
-            fid1.WriteLine(buf)
-            buf = fid2.ReadLine
-            d = buf.Split(","c)
-            xdk = CSng(d(2))
-            Diff1DCom.RoundTreat(kind, nx, xdk)
-            ' The second field is rewritten as a fixed 1 here and as 2 on the exit line; only the
-            ' concentration field is rounded.
-            buf = d(0) & ",   1,  " & Str(xdk)
-            fid1.WriteLine(buf)
-            For IL = 1 To Diff1DCom.NL
-                For nm = 1 To 2
+            '
+            If Diff1DCom.Mstat = 0 Then
+                '
+                '====================== 定常の場合 ============================
+                '
+                buf = fid2.ReadLine
+                fid1.WriteLine(buf)
+                buf = fid2.ReadLine
+                fid1.WriteLine(buf)
+                buf = fid2.ReadLine
+                d = buf.Split(","c)
+                xdk = CSng(d(2))
+                Diff1DCom.RoundTreat(kind, nx, xdk)
+                ' The second field is rewritten as a fixed 1 here and as 2 on the exit line; only the
+                ' concentration field is rounded.
+                buf = d(0) & ",   1,  " & Str(xdk)
+                fid1.WriteLine(buf)
+                For IL = 1 To Diff1DCom.NL
+                    For nm = 1 To 2
+                        buf = fid2.ReadLine
+                        fid1.WriteLine(buf)
+                    Next nm
+                    For n1 = 1 To Diff1DCom.Mesh(IL)
+                        buf = fid2.ReadLine
+                        d = buf.Split(","c)
+                        xdk = CSng(d(1))
+                        Diff1DCom.RoundTreat(kind, nx, xdk)
+                        buf = "  " & Str(n1) & ",  " & Str(xdk)
+                        fid1.WriteLine(buf)
+                    Next n1
+                Next IL
+                buf = fid2.ReadLine
+                d = buf.Split(","c)
+                xdk = CSng(d(2))
+                Diff1DCom.RoundTreat(kind, nx, xdk)
+                buf = d(0) & ",   2,  " & Str(xdk)
+                fid1.WriteLine(buf)
+                ResLayerBound(fid2, fid1, kind, nx)
+                buf = fid2.ReadLine
+                fid1.WriteLine(buf)
+                For nm = 1 To 3
                     buf = fid2.ReadLine
                     fid1.WriteLine(buf)
                 Next nm
-                For n1 = 1 To Diff1DCom.Mesh(IL)
+                For n2 = 1 To 2
+
                     buf = fid2.ReadLine
                     d = buf.Split(","c)
                     xdk = CSng(d(1))
                     Diff1DCom.RoundTreat(kind, nx, xdk)
-                    buf = "  " & Str(n1) & ",  " & Str(xdk)
+                    buf = d(0) & ",  "
+                    ' Fields are padded to fixed columns 12, 32 and 46; Space raises an error if the
+                    ' text so far is already longer than the column.
+                    buf = buf & Space(12 - Len(buf)) & Str(xdk) & ",  "
+                    knt = CInt(d(2))
+                    buf = buf & Space(32 - Len(buf)) & Str(knt) & ",  "
+                    buf = buf & Space(46 - Len(buf)) & d(3)
                     fid1.WriteLine(buf)
-                Next n1
-            Next IL
-            buf = fid2.ReadLine
-            d = buf.Split(","c)
-            xdk = CSng(d(2))
-            Diff1DCom.RoundTreat(kind, nx, xdk)
-            buf = d(0) & ",   2,  " & Str(xdk)
-            fid1.WriteLine(buf)
-            ResLayerBound(fid2, fid1, kind, nx)
-            buf = fid2.ReadLine
-            fid1.WriteLine(buf)
-            For nm = 1 To 3
+
+                Next n2
+
+                '
+                '===================== 非定常の場合 ===========================
+                '
+            Else
                 buf = fid2.ReadLine
                 fid1.WriteLine(buf)
-            Next nm
-            For n2 = 1 To 2
-
                 buf = fid2.ReadLine
+                fid1.WriteLine(buf)
                 d = buf.Split(","c)
-                xdk = CSng(d(1))
-                Diff1DCom.RoundTreat(kind, nx, xdk)
-                buf = d(0) & ",  "
-                ' Fields are padded to fixed columns 12, 32 and 46; Space raises an error if the
-                ' text so far is already longer than the column.
-                buf = buf & Space(12 - Len(buf)) & Str(xdk)
-                knt = CInt(d(2))
-                buf = buf & Space(32 - Len(buf)) & Str(knt) & ",  "
-                buf = buf & Space(46 - Len(buf)) & d(3)
-                fid1.WriteLine(buf)
-
-            Next n2
-
-            '
-            '===================== 非定常の場合 ===========================
-            '
-        Else
-            buf = fid2.ReadLine
-            fid1.WriteLine(buf)
-            buf = fid2.ReadLine
-            fid1.WriteLine(buf)
-            d = buf.Split(","c)
-            kk1 = CInt(d(1))
-            kk2 = CInt(d(3))
-            '二分間隔時間の出力
-            If Diff1DCom.Nstep > 1 Then
-                ' With kk1 = 7 and kk2 = 4: L2 = 3 and 7 \ 4 = 1, so kk2 becomes 2 (cycles 4 and
-                ' 7). When Nstep is 1 or less, kk2 keeps the value read from the file.
-                L2 = kk1 Mod kk2
-                kk2 = kk1 \ kk2
-                If L2 > 0 Then kk2 = kk2 + 1
-                buf = fid2.ReadLine
-                fid1.WriteLine(buf)
-            End If
-            '
-            For nm = 1 To 3
-
-                buf = fid2.ReadLine
-                fid1.WriteLine(buf)
-            Next nm
-            '
-            For n1 = 0 To kk2
-                ' Block 0 holds a single time record; each of the following kk2 blocks holds Nstep
-                ' records.
-                If n1 = 0 Then
-                    n2 = 1
-                Else
-                    n2 = Diff1DCom.Nstep
+                kk1 = CInt(d(1))
+                kk2 = CInt(d(3))
+                '二分間隔時間の出力
+                If Diff1DCom.Nstep > 1 Then
+                    ' With kk1 = 7 and kk2 = 4: L2 = 3 and 7 \ 4 = 1, so kk2 becomes 2 (cycles 4 and
+                    ' 7). When Nstep is 1 or less, kk2 keeps the value read from the file.
+                    L2 = kk1 Mod kk2
+                    kk2 = kk1 \ kk2
+                    If L2 > 0 Then kk2 = kk2 + 1
+                    buf = fid2.ReadLine
+                    fid1.WriteLine(buf)
                 End If
                 '
-                For nm = 1 To n2
-                    buf = fid2.ReadLine  'ファイルから経過時間データを読む（文字）
-                    fid1.WriteLine(buf)  '経過時間データをファイルに出力
-                    buf = fid2.ReadLine  ' 初期供給濃度データをファイルから読む（文字）
-                    d = buf.Split(","c)
-                    xdk = CSng(d(2))   '供給濃度データに端数処理
-                    Diff1DCom.RoundTreat(kind, nx, xdk)
-                    buf = d(0) & ",   1,  " & Str(xdk) ' 初期供給濃度データに端数処理
-                    fid1.WriteLine(buf)  ' 濃度端数結果のファイル出力
-                    For IL = 1 To Diff1DCom.NL
+                For nm = 1 To 3
 
-                        For ih = 1 To 2
-                            buf = fid2.ReadLine  '濃度分布の上２行をファイルから読む文字）
-                            fid1.WriteLine(buf)
-                        Next ih
-                        For im = 1 To Diff1DCom.Mesh(IL)
-                            buf = fid2.ReadLine  '１行分の濃度分布をファイルから読む（文字）
-                            d = buf.Split(","c)
-                            xdk = CSng(d(1))
-                            Diff1DCom.RoundTreat(kind, nx, xdk)  '１行分の濃度分布に端数処理
-                            buf = "  " & Str(im) & ",  " & Str(xdk) ' 濃度端数のデータファイル出力
-                            fid1.WriteLine(buf)
-                        Next im
-                    Next IL
-                    buf = fid2.ReadLine  '点濃度データと流出濃度データをファイルから読む文字）
-                    d = buf.Split(","c)
-                    xdk = CSng(d(2))
-                    Diff1DCom.RoundTreat(kind, nx, xdk)  '濃度の端数処理
-                    buf = d(0) & ",   2,  " & Str(xdk)
-                    fid1.WriteLine(buf)  ' 濃度の端数データ出力
-                    ResLayerBound(fid2, fid1, kind, nx)
                     buf = fid2.ReadLine
                     fid1.WriteLine(buf)
                 Next nm
-            Next n1
-            '
-            For nm = 1 To 3
-                buf = fid2.ReadLine
-                fid1.WriteLine(buf)
-            Next nm
-            For nm = 1 To 2
-                buf = fid2.ReadLine
-                d = buf.Split(","c)
-                xdk = CSng(d(1))
-                Diff1DCom.RoundTreat(kind, nx, xdk)
-                buf = d(0) & ",  "
-                buf = buf & Space(12 - Len(buf)) & Str(xdk) & ",  "
                 '
-                knt = CInt(d(2))
-                buf = buf & Space(32 - Len(buf)) & Str(knt) & ",  "
+                For n1 = 0 To kk2
+                    ' Block 0 holds a single time record; each of the following kk2 blocks holds Nstep
+                    ' records.
+                    If n1 = 0 Then
+                        n2 = 1
+                    Else
+                        n2 = Diff1DCom.Nstep
+                    End If
+                    '
+                    For nm = 1 To n2
+                        buf = fid2.ReadLine  'ファイルから経過時間データを読む（文字）
+                        fid1.WriteLine(buf)  '経過時間データをファイルに出力
+                        buf = fid2.ReadLine  ' 初期供給濃度データをファイルから読む（文字）
+                        d = buf.Split(","c)
+                        xdk = CSng(d(2))   '供給濃度データに端数処理
+                        Diff1DCom.RoundTreat(kind, nx, xdk)
+                        buf = d(0) & ",   1,  " & Str(xdk) ' 初期供給濃度データに端数処理
+                        fid1.WriteLine(buf)  ' 濃度端数結果のファイル出力
+                        For IL = 1 To Diff1DCom.NL
+
+                            For ih = 1 To 2
+                                buf = fid2.ReadLine  '濃度分布の上２行をファイルから読む文字）
+                                fid1.WriteLine(buf)
+                            Next ih
+                            For im = 1 To Diff1DCom.Mesh(IL)
+                                buf = fid2.ReadLine  '１行分の濃度分布をファイルから読む（文字）
+                                d = buf.Split(","c)
+                                xdk = CSng(d(1))
+                                Diff1DCom.RoundTreat(kind, nx, xdk)  '１行分の濃度分布に端数処理
+                                buf = "  " & Str(im) & ",  " & Str(xdk) ' 濃度端数のデータファイル出力
+                                fid1.WriteLine(buf)
+                            Next im
+                        Next IL
+                        buf = fid2.ReadLine  '点濃度データと流出濃度データをファイルから読む文字）
+                        d = buf.Split(","c)
+                        xdk = CSng(d(2))
+                        Diff1DCom.RoundTreat(kind, nx, xdk)  '濃度の端数処理
+                        buf = d(0) & ",   2,  " & Str(xdk)
+                        fid1.WriteLine(buf)  ' 濃度の端数データ出力
+                        ResLayerBound(fid2, fid1, kind, nx)
+                        buf = fid2.ReadLine
+                        fid1.WriteLine(buf)
+                    Next nm
+                Next n1
                 '
-                buf1 = LTrim(d(3))
-                buf = buf & Space(46 - Len(buf)) & buf1 & ",  "
-                '
-                xdk = CSng(d(4))
-                buf = buf & Space(54 - Len(buf)) & Str(xdk)
-                fid1.WriteLine(buf)
-            Next nm
-        End If
-        ' The closing line is copied as it is.
-        buf = fid2.ReadLine
-        fid1.WriteLine(buf)
-        fid2.Close() '出力結果データファイル閉じる
-        fid1.Close() '作業ファイル閉じる
+                For nm = 1 To 3
+                    buf = fid2.ReadLine
+                    fid1.WriteLine(buf)
+                Next nm
+                For nm = 1 To 2
+                    buf = fid2.ReadLine
+                    d = buf.Split(","c)
+                    xdk = CSng(d(1))
+                    Diff1DCom.RoundTreat(kind, nx, xdk)
+                    buf = d(0) & ",  "
+                    buf = buf & Space(12 - Len(buf)) & Str(xdk) & ",  "
+                    '
+                    knt = CInt(d(2))
+                    buf = buf & Space(32 - Len(buf)) & Str(knt) & ",  "
+                    '
+                    buf1 = LTrim(d(3))
+                    buf = buf & Space(46 - Len(buf)) & buf1 & ",  "
+                    '
+                    xdk = CSng(d(4))
+                    buf = buf & Space(54 - Len(buf)) & Str(xdk)
+                    fid1.WriteLine(buf)
+                Next nm
+            End If
+            ' The closing line is copied as it is.
+            buf = fid2.ReadLine
+            fid1.WriteLine(buf)
+        Finally
+            fid2.Close() '出力結果データファイル閉じる
+            fid1.Close() '作業ファイル閉じる
+        End Try
     End Sub
     '
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
@@ -340,6 +355,7 @@ Public Class Diff1DPost
 
                 fid1.Close()
             Catch
+                If fid1 IsNot Nothing Then fid1.Close()
                 iend = -1
             End Try
             '
