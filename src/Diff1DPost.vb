@@ -66,13 +66,13 @@ Public Class Diff1DPost
         buf = fid1.ReadLine
         buf = fid1.ReadLine
         buf = fid1.ReadLine
-        ' The fourth line after the marker carries the lowest concentration in its second field;
+        ' The fourth line after the marker carries the highest concentration in its second field;
         ' its magnitude, scaled by xdk, decides how RoundPrep sets kind and nx.
         xdk1 = System.Math.Abs(CSng(buf.Split(","c)(1)))
         fid1.Close()
         '
         xdk1 = xdk1 * xdk
-        ' A lowest concentration of 0 has no magnitude, so it takes the unit xdk itself.
+        ' A highest concentration of 0 has no magnitude, so it takes the unit xdk itself.
         If xdk1 = 0 Then xdk1 = xdk
         '１０のべき乗指数、下部桁数設定
         Diff1DCom.RoundPrep(kind, nx, xdk1)

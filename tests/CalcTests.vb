@@ -57,6 +57,13 @@ Public Class CalcTests
             Assert.True(faces(k) > faces(k - 1) And faces(k) <= 0.25)
         Next
         Assert.InRange(faces(4), 0.24, 0.25)
+        ' A first step as long as the output interval: each step still starts from the last one.
+        Calc(menu.MenuCalT, Path.Combine(Work, "two.dat"))
+        Reply(DialogResult.OK)
+        Conditions("1E+09", "4", "2.5E+08")
+        faces = IO.File.ReadAllLines(Path.Combine(Work, "two.rep")).Where(Function(l) l.StartsWith("  層")).Select(Function(l) Val(l.Split(","c)(1))).ToArray()
+        Assert.All(faces, Sub(f) Assert.InRange(f, 0, 0.25))
+        Assert.InRange(faces(4), 0.24, 0.25)
     End Sub
 
     <Fact>

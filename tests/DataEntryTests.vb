@@ -85,15 +85,18 @@ Public Class DataEntryTests
         Reply(DialogResult.OK)
         CalcTests.Calc(menu.MenuCalS, file)
         Choose(menu.MenuFile1)
-        Dim cond = Find(Of Diff1DDat1)()
-        cond.RadioButton13.Checked = True
-        cond.Button1.PerformClick()
-        Dim stages = Find(Of Diff1DDat2)()
-        Reply(Path.Combine(Work, "two.rep"), DialogResult.OK)
-        For k = 1 To 4
-            stages.Button1.PerformClick()
+        ' The data file is no result file: the condition form comes back for another choice.
+        For Each chosen In {file, Path.Combine(Work, "two.rep")}
+            Dim cond = Find(Of Diff1DDat1)()
+            cond.RadioButton13.Checked = True
+            cond.Button1.PerformClick()
+            Dim stages = Find(Of Diff1DDat2)()
+            Reply(chosen, DialogResult.OK)
+            For k = 1 To 4
+                stages.Button1.PerformClick()
+            Next
         Next
-        Assert.Equal("ファイル読み込みＯＫ", Boxes.Last().Split(":"c)(0))
+        Assert.Equal({"ファイル読み込みエラー", "ファイル読み込みＯＫ"}, Boxes.Skip(1).Select(Function(b) b.Split(":"c)(0)))
         Assert.Equal(" .90625", Find(Of Diff1DDat3)().DataGrid1.Item(1, 0).Value)
         Assert.Equal({1.0F, 0.03125F}, {InitData, ConcInit(2, 4)})
     End Sub
@@ -106,6 +109,9 @@ Public Class DataEntryTests
         Dim cond = Find(Of Diff1DDat1)()
         cond.TextBox2.Text = "2"
         cond.Button1.PerformClick()
+        Reply(DialogResult.OK)
+        Find(Of Diff1DDat2)().Button5.PerformClick()
+        Assert.Equal("操作エラー: 貼り付けたデータ種類が異なります！", Boxes.Single())
         Dim grid = Find(Of Diff1DDat2)().DataGrid1
         grid.ClearSelection()
         grid.Item(2, 0).Selected = True

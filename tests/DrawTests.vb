@@ -23,5 +23,6 @@ Public Class DrawTests
         Assert.True(Shows(draw.PictureBox1, Drawing.Color.LightGreen))
         Assert.False(Shows(draw.PictureBox1, Drawing.Color.LightCyan))
         Assert.False(Shows(draw.PictureBox1, Drawing.Color.LightBlue))
+        Assert.Equal({50.0F, 50.0F}, {Pan(draw, draw.PictureBox1, 100, 150), Pan(draw, draw.PictureBox1, 200, 200)})
     End Sub
 End Class

@@ -44,6 +44,8 @@ Public Class PlotTests
         Assert.Equal("層番号(From、To)＝ 2、 2", plot.Label3.Text)
         Assert.Equal({0.90625F, 0.03125F, 0.25F}, {Tu(1), Tu(8), ConcLB(2)})
         Assert.Equal(0, Kcolorfill)
+        ' A drag pans the picture; a press and release in place after it leaves the offset.
+        Assert.Equal({50.0F, 50.0F}, {Pan(plot, plot.PictureBox1, 100, 150), Pan(plot, plot.PictureBox1, 200, 200)})
     End Sub
 
     <Fact>

@@ -80,6 +80,15 @@ Public MustInherit Class UiTest
         grid.Item(col, row).Value = value
     End Sub
 
+    ''' <summary>Presses the middle button at (x0, x0) of a picture, moves to (x1, x1) and lets go,
+    ''' then gives the form's pan offset Xmove.</summary>
+    Protected Shared Function Pan(form As Form, picture As PictureBox, x0 As Integer, x1 As Integer) As Single
+        Dim raise = Sub(name As String, x As Integer) GetType(Control).GetMethod(name, Hidden).
+            Invoke(picture, {New MouseEventArgs(MouseButtons.Middle, 1, x, x, 0)})
+        raise("OnMouseDown", x0) : raise("OnMouseMove", x1) : raise("OnMouseUp", x1)
+        Return CSng(form.GetType().GetField("Xmove", Hidden).GetValue(form))
+    End Function
+
     ''' <summary>データ → データファイル読み込み, with the path typed into the form, then 設定.</summary>
     Protected Shared Function LoadData(menu As Diff1DMenu, file As String) As AnalDat6
         Choose(menu.MenuFile0)
