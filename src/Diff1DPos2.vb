@@ -550,6 +550,7 @@ Public Class Diff1DPos2
                 ytop = y - dX
                 gr.DrawString(Istr, font0, Brushes.Black, xlabel, ytop)
             End If
+            objPen.Dispose()
             yy = y
         Next k
         '
@@ -762,6 +763,7 @@ Public Class Diff1DPos2
             gr.DrawLine(objPen, Xbuf(1), yi, Xbuf(2), yi)
             gr.DrawLine(objPen, Xbuf(2), yi, Xbuf(2), yj)
             gr.DrawLine(objPen, Xbuf(2), yj, Xbuf(1), yj)
+            objPen.Dispose()
         End If
     End Sub
     '

@@ -535,6 +535,7 @@ Lab999:
                 gr.DrawString(s1, f1, Brushes.Black, XrectL, yrate)
             End If
 
+            gpen.Dispose()
             y0old = ypbase
 
         Next
@@ -840,6 +841,7 @@ Lab999:
             gr.DrawLine(gpen, Xbuf(1), yi, Xbuf(2), yi)
             gr.DrawLine(gpen, Xbuf(2), yi, Xbuf(2), yj)
             gr.DrawLine(gpen, Xbuf(2), yj, Xbuf(1), yj)
+            gpen.Dispose()
         End If
     End Sub
 
