@@ -3,7 +3,7 @@ Public Class Diff1DDat1
 
     Private Sub BoundChange()
         'Sub P-26 境界条件の入力画面（汎用タイプ） 
-        Dim ib, KindLb(), KindRb(), Nba, nn As Integer
+        Dim ib, KindLb(), KindRb(), Nba As Integer
         Dim TimeStepb() As Single, BoundDataLb(,) As Single, BoundDataRb(,) As Single
 
         ' ReDim without Preserve clears the shared arrays, so the old steps 1..Nstepb are copied

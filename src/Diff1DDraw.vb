@@ -96,7 +96,7 @@ Public Class Diff1DDraw
     Private Sub DrawExecute(ByRef gr As Graphics)
 
         Dim s As String
-        Dim i, j, K, ms As Integer
+        Dim i, K As Integer
         Dim Xf As Single
         Dim XL, WL, Al, dxL, dyL, Xb, Yb As Single
         Dim wrate, hrate, Xup, Yup As Single

@@ -228,12 +228,12 @@ Public Class Diff1DPos3
 
     Private Sub DrawExecute(ByRef gr As Graphics)
 
-        Dim s1, s2, comline As String
+        Dim s1, comline As String
         Dim f1 As New Font("ＭＳ ゴシック", 10, FontStyle.Bold)
         Dim sbrush As Brush = New SolidBrush(Color.Black)
-        Dim k1, k2, kl As Integer
+        Dim kl As Integer
         Dim resolx, resoly, Lessly, Lessy As Single
-        Dim alfx, alfy, alfxy, Lessall, jrate, yrate As Single
+        Dim alfx, alfy, Lessall, jrate As Single
         Dim zmax, zmin As Single
 
         If Nstep = 1 Then
@@ -295,13 +295,10 @@ Public Class Diff1DPos3
         'the whole routine is done by one cycle do--loop
         '-------parameter for drawing	Xdiv(),Kdiv,ndiv,zmax,zmin		
 
-        Dim i, i0, i1, i2, ig, ich, ics, k1, i1o, knd As Integer
-        Dim zminold, zminstd As Single
-        Dim yminus, ysign1, ysign2, yrate, xdivold, xold As Single
-        Dim kdivarea, kdivold As Boolean
+        Dim i, i0, i1, i2, ig, ich, ics, knd As Integer
+        Dim yminus, ysign1, yrate, xdivold, xold As Single
+        Dim kdivarea As Boolean
         Dim colorx As Color
-
-        zminold = zmin : zminstd = Zstd(0) 'for protecting the critical value
 
         If zmax > Zstd(ndiv) Then
             ics = 1
@@ -336,7 +333,7 @@ Public Class Diff1DPos3
 
         If Kcolorfill > 0 Or ich > 0 Then
 
-            colorSet(Kstd(knd), colorx)
+            ColorSet(Kstd(knd), colorx)
             WholeElem(gr, colorx, yi, yj)
         End If
         GoTo Lab999
@@ -345,7 +342,7 @@ Lab100:
         ig = 0
         For i = kstart To kend
 
-            colorSet(Kstd(i), colorx)
+            ColorSet(Kstd(i), colorx)
             Dim gpen As New Pen(colorx)
 
             'check of passing a specific division line
@@ -407,7 +404,7 @@ Lab100:
                                 i1 = ndiv
                             End If
 
-                            colorSet(Kstd(i1), colorx)
+                            ColorSet(Kstd(i1), colorx)
                             xold = xdivold
                             For i2 = 1 To 2
                                 If Zdumy(i2) > Zstd(i) Then xdivold = Xbuf(i2) : Exit For
@@ -425,7 +422,7 @@ Lab100:
                 Else
                     i1 = ndiv
                 End If
-                colorSet(Kstd(i1), colorx)
+                ColorSet(Kstd(i1), colorx)
                 xold = Xbuf(1) : xdivold = Xbuf(2)
                 SectDraw(gr, xold, xdivold, yi, yj, colorx)
             End If
@@ -449,25 +446,19 @@ Lab999:
     Private Sub IsoDraw(ByRef gr As Graphics, k1 As Integer, k2 As Integer, _
                         ndiv As Integer, z1 As Single, z2 As Single)
 
-        Dim i, k, kl, ks, msum, kstart, kend As Integer
-        Dim i0, i1, i2, inow, k08, [is] As Integer
-        Dim nr, jd, jc As Integer
-        Dim s1, s2 As String
+        Dim i, k, kl, msum, kstart, kend As Integer
+        Dim k08 As Integer
+        Dim s1 As String
         Dim f1 As New Font("ＭＳ ゴシック", 10, FontStyle.Bold)
         Dim rlen() As Single
-        Dim dx0, dy0, dx1, dy1, ypbase, zc, xmin, xmax, jrate As Single
-        Dim Dxcolorfill, Dycolorfill, Xrectu, Xrectl, Xrect1, Xrect2, Ycolorfill, jsize, jmuji As Single
+        Dim ypbase, zc, jrate As Single
+        Dim Dxcolorfill, Dycolorfill, Xrectu, XrectL, Xrect1, Xrect2, Ycolorfill, jsize As Single
         Dim dxrect, xdivold, xstart, xsave, yi, yj, yrate As Single
         Dim x0old, y0old As Single
-        Dim z0, zdiv As Single
-        Dim zmax, zmin, xdiv(,), ydiv As Single
-        Dim kred, klp, klow, kup, kon As Integer
-        Dim bool As Boolean
+        Dim zmax, zmin, xdiv(,) As Single
+        Dim kred, klow As Integer
 
         Dim colorx As Color
-
-
-        Dim mu As Integer
 
 
         'parameters
@@ -479,7 +470,6 @@ Lab999:
         ReDim xdiv(NL, MeshMax)
 
         jrate = z2 - z1
-        zdiv = jrate / ndiv
 
         'draw line of scale
 
@@ -503,7 +493,7 @@ Lab999:
             If kred < ndiv Then zc = z1 + jrate * kred / ndiv Else zc = z2
             Zstd(kred) = zc
             Kstd(kred) = CInt(511 * kred / ndiv)
-            colorSet(Kstd(kred), colorx)
+            ColorSet(Kstd(kred), colorx)
 
             Dim gpen As New Pen(colorx)
             If kred = 0 Then
@@ -530,7 +520,7 @@ Lab999:
             If (ndiv < 21) Or (kred = 0) Or (kred = 64) Or (kred = 128) _
                 Or (kred = 192) Or (kred = 256) Then
                 s1 = Str(zc)
-                yrate = ypbase - dxcolorfill
+                yrate = ypbase - Dxcolorfill
 
                 gr.DrawString(s1, f1, Brushes.Black, XrectL, yrate)
             End If
@@ -566,18 +556,18 @@ Lab999:
         XYCalc(XrectL, yj)
 
         For kl = k1 To k2
-            msum = mesh(kl)
+            msum = Mesh(kl)
 
             ' Each layer is drawn as Mesh+1 segments: a half cell from the left boundary to the
             ' first node, full cells between nodes, and a half cell to the right boundary.
             ' Xdumy(2) and Zdumy(2) carry over as the next segment's left end, so the segments
             ' must run in order.
-            For k08 = 0 To Msum
+            For k08 = 0 To msum
                 ' Case 0 is tested before Case Mesh(kl), so it wins when the two are equal.
                 Select Case k08
                     Case 0 'left side area
                         dxrect = 0.5 * rlen(kl)
-                        Xdumy(2) = Xdiv(kl, 1)
+                        Xdumy(2) = xdiv(kl, 1)
                         Xdumy(1) = Xdumy(2) - dxrect
 
                         If kl = 1 Then
@@ -615,29 +605,29 @@ Lab999:
 
                 'draw and color of each elements
                 LimitValue(zmax, zmin)
-                divset(kstart, kend, ndiv, zmax, zmin)
+                DivSet(kstart, kend, ndiv, zmax, zmin)
 
                 If kstart >= 0 Then
                     For i = 1 To 2
                         xsave = Xdumy(i)
-                        XYcalc(XSAVE, YRATE)
-                        Xbuf(I) = XSAVE
+                        XYCalc(xsave, yrate)
+                        Xbuf(i) = xsave
                     Next
 
-                    ElemDraw(gr, Kstart, kend, Ndiv, yi, yj, zmax, zmin)
+                    ElemDraw(gr, kstart, kend, ndiv, yi, yj, zmax, zmin)
                 End If
             Next
         Next
 
         'cell frame drawing
 
-        xdivold = Xdiv(k1, 1) - 0.5 * rlen(k1)
+        xdivold = xdiv(k1, 1) - 0.5 * rlen(k1)
         XrectL = 0
         jsize = yi - yj
 
         For kl = k1 To k2
             x0old = xdivold : xdivold = xdivold + Rlength(kl)
-            Xrectu = xdivold : XYcalc(x0old, XRECTL) : XYcalc(Xrectu, XRECTL)
+            Xrectu = xdivold : XYCalc(x0old, XrectL) : XYCalc(Xrectu, XrectL)
             Xrect1 = Xrectu - x0old
             gr.DrawRectangle(Pens.Black, x0old, yj, Xrect1, jsize)
         Next
@@ -671,11 +661,11 @@ Lab999:
 
         xs = 0.0
         XrectL = WidthL
-        XYcalc(xs, XRECTL)
+        XYCalc(xs, XrectL)
 
         ys = pa
         yj = 0.0
-        XYcalc(ys, YJ)
+        XYCalc(ys, yj)
 
         xlong = ys - xs : ylong = yj - XrectL
 
@@ -720,9 +710,9 @@ Lab999:
             End If
 
             For i = k1 To k2
-                kls = kstartL(i)
+                kls = KstartL(i)
                 ks = kls + Mesh(i) - 1
-                For kli = kstartL(k1) To ks
+                For kli = KstartL(k1) To ks
                     If ib = 0 Then
                         ib = 1 : zmax = Tu(kli) : zmin = zmax
                     ElseIf Tu(kli) < zmin Then
@@ -866,8 +856,6 @@ Lab999:
         Dim kstp, ks, kex, kk, kst, ken As Integer
         Dim timew0 As DateTime
 
-        Dim f5 As New Font("ＭＳ ゴシック", 9)
-        Dim semi As Brush = New SolidBrush(Color.Green)
 
         TimeWait = CSng(Val(TextBox1.Text))
 
@@ -968,7 +956,7 @@ Lab999:
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
 
-        Dim kc, kd As Integer
+        Dim kc As Integer
 
         If Nstep = 1 Then
             If Ktime > 0 Then
@@ -1091,9 +1079,7 @@ Lab30:
 
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
 
-        Dim kstp, ks, kk, kex, kslide, kst, ken, kh, kgo As Integer
-        Dim f5 As New Font("ＭＳ ゴシック", 9)
-        Dim semi As Brush = New SolidBrush(Color.Green)
+        Dim kstp, ks, kk, kex, kslide, ken, kh, kgo As Integer
         Dim s1, s2 As String
 
         Dim draw As Bitmap
