@@ -18,7 +18,7 @@ Public Class Diff1DMenu
     Private Sub UFileAOpen(ByVal i As Integer)
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         Fm = UFileA(i)
         ' InOut is shared state read by AnalDat6, so it must be set before that form is created.
@@ -77,13 +77,13 @@ Public Class Diff1DMenu
         KnewUFileA = 0
     End Sub
     ''' <summary>
-    ''' DataStoreCheck reports through kend; a value of 7 cancels the action before any form is
+    ''' DataStoreCheck reports through kend; vbNo cancels the action before any form is
     ''' opened. The same guard precedes each calculation, post-processing and exit handler.
     ''' </summary>
     Private Sub MenuFile0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuFile0.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         InOut = 0
         Dim AnalDat6Form As AnalDat6 = New AnalDat6
@@ -116,7 +116,7 @@ Public Class Diff1DMenu
     Private Sub MenuCalS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCalS.Click, MenuCal1.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         ' Mstat is read by Diff1DCalc: 0 here for the steady run, 1 in the transient handler.
         Mstat = 0
@@ -128,7 +128,7 @@ Public Class Diff1DMenu
     Private Sub MenuCalT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCalT.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         Mstat = 1
         Dim Diff1DCalcForm As Diff1DCalc = New Diff1DCalc
@@ -139,7 +139,7 @@ Public Class Diff1DMenu
     Private Sub MenuContour_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuContour.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         ' KindPost tells Diff1DPost which mode to run, 1 to 4 in the order of the post-processing
         ' menu.
@@ -151,7 +151,7 @@ Public Class Diff1DMenu
     Private Sub MenuContourS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuContourS.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         KindPost = 2
         Dim Diff1DPostForm As Diff1DPost = New Diff1DPost
@@ -161,7 +161,7 @@ Public Class Diff1DMenu
     Private Sub MenuPostM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPostM.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         KindPost = 3
         Dim Diff1DPostForm As Diff1DPost = New Diff1DPost
@@ -172,7 +172,7 @@ Public Class Diff1DMenu
     Private Sub MenuPostKD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPostKD.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         KindPost = 4
         Dim Diff1DPostForm As Diff1DPost = New Diff1DPost
@@ -182,7 +182,7 @@ Public Class Diff1DMenu
     Private Sub MenuEnd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuEnd.Click
         Dim kend As Integer
         Call DataStoreCheck(kend)
-        If kend = 7 Then Exit Sub
+        If kend = vbNo Then Exit Sub
 
         End
     End Sub
