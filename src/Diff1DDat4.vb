@@ -12,7 +12,7 @@ Public Class Diff1DDat4
         If KStage = KStageP Then
             GoTo 100
         End If
-        MsgBox("貼り付けたデータの層番号が異なります！", 0 + 0, "操作エラー")
+        MsgBox("貼り付けたデータの層番号が異なります！", MsgBoxStyle.OkOnly, "操作エラー")
         Exit Sub
 
 100:    For ICancel As Integer = 0 To NMdiv(KStage)
@@ -58,16 +58,16 @@ Public Class Diff1DDat4
         Dim Lines() As String
         Dim Fields() As String
 
-        Dim LF As Char() = {Chr(CInt("&H0D"))}
-        Dim DL As Char() = {Chr(CInt("&H09")), Chr(CInt("&H2C"))}
+        Dim LineBreak As Char() = {vbCr}
+        Dim DL As Char() = {vbTab, ","c}
         If Clipboard.GetDataObject.GetDataPresent(DataFormats.Text) = False Then
-            MsgBox("クリップボードのデータ形式が違います！", 0 + 0, "データエラー")
+            MsgBox("クリップボードのデータ形式が違います！", MsgBoxStyle.OkOnly, "データエラー")
             Exit Sub
         End If
 
         ' CRLF and lone LF are made CR first so CRLF, CR and LF breaks all split on the CR
         ' character; a trailing break leaves an empty last line, dropped below.
-        Lines = Clipboard.GetText.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(LF)
+        Lines = Clipboard.GetText.Replace(vbCrLf, vbCr).Replace(vbLf, vbCr).Split(LineBreak)
 
         KD2 = Lines.Length '貼り付けデータ行数
         If Lines(KD2 - 1) = "" Then
