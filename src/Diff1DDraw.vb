@@ -52,15 +52,15 @@ Public Class Diff1DDraw
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
 
         'スクリーンモードの切換
-        If Diff1DCom.Kscreen = 0 Then
-            Diff1DCom.Kscreen = 1
+        If Kscreen = 0 Then
+            Kscreen = 1
         Else
-            Diff1DCom.Kscreen = 0
+            Kscreen = 0
         End If
-        Call Diff1DCom.OptFileOut()
+        Call OptFileOut()
 
         '画面を切換える
-        If Diff1DCom.Kscreen = 0 Then
+        If Kscreen = 0 Then
             DesktopBounds = Screen.PrimaryScreen.WorkingArea
             PictureBox1.Size = New Size(ClientSize.Width - 184, ClientSize.Height - 94)
         Else
@@ -84,11 +84,11 @@ Public Class Diff1DDraw
     Private Sub DrawAreaSet()
 
         'PictureBox1の範囲
-        Diff1DCom.Xlower = 40
+        Xlower = 40
         ' Leaves a 40-pixel margin on each side; a 600-wide box draws from 40 to 560.
-        Diff1DCom.Xupper = PictureBox1.Width - 40
-        Diff1DCom.Ylower = 40
-        Diff1DCom.Yupper = PictureBox1.Height - 40
+        Xupper = PictureBox1.Width - 40
+        Ylower = 40
+        Yupper = PictureBox1.Height - 40
 
     End Sub
     '*******************************************
@@ -107,37 +107,37 @@ Public Class Diff1DDraw
         Xb = gr.DpiX                   'Xdirection
         Yb = gr.DpiY                   'Ydirection
 
-        Xup = Diff1DCom.Xupper - Diff1DCom.Xlower
-        Yup = Diff1DCom.Yupper - Diff1DCom.Ylower
+        Xup = Xupper - Xlower
+        Yup = Yupper - Ylower
         '   *** 表示する層番号を読み込む（0は全層）***
         Klayer = Val(TextBox1.Text)
         If Klayer = 0 Then
-            Diff1DCom.KL1 = 1             'First layer
-            Diff1DCom.KL2 = Diff1DCom.NL  'Last layer
+            KL1 = 1             'First layer
+            KL2 = NL            'Last layer
         Else
-            Diff1DCom.KL1 = Klayer
-            Diff1DCom.KL2 = Klayer
+            KL1 = Klayer
+            KL2 = Klayer
         End If
         ' Ratio of vertical to horizontal dpi; it is 1 when pixels are square.
-        Diff1DCom.Cfix = Yb / Xb
+        Cfix = Yb / Xb
 
         '   *** 表示する全長さLを求める ***
         XL = 0
         ' Only the chosen layers are summed, so a single layer is stretched to fill the whole
         ' area.
-        For K = Diff1DCom.KL1 To Diff1DCom.KL2
-            XL = XL + Diff1DCom.Rlength(K)
+        For K = KL1 To KL2
+            XL = XL + Rlength(K)
         Next K
 
         '   *** 長さと幅の共通スケールを求める ***
-        WL = Diff1DCom.WidthL
+        WL = WidthL
         ' The smaller of the two ratios is used so that both length and width fit. On a 600x450
         ' box, Xup=520 and Yup=370; with XL=10 and WL=2 the ratios are 52 and 185, so the scale is
         ' 52.
         wrate = Xup / XL
         hrate = Yup / WL
-        Diff1DCom.XYscale = hrate
-        If wrate < hrate Then Diff1DCom.XYscale = wrate
+        XYscale = hrate
+        If wrate < hrate Then XYscale = wrate
 
         '   *** 作画データの大要を書く ***
         s = "長さ＝" + Str(XL) + "    幅＝" + Str(WL)
@@ -145,52 +145,52 @@ Public Class Diff1DDraw
 
         '   *** 各層毎の作画処理
         Xf = 0
-        For K = Diff1DCom.KL1 To Diff1DCom.KL2
+        For K = KL1 To KL2
             Dim Xp1, Xp2, Yp1, Yp2 As Single
 
             '   *** 各層の座標データを作り、描画エリアに変換する ***
-            Xp1 = Xf : Yp1 = Diff1DCom.WidthL
-            Call Diff1DCom.XYCalc(Xp1, Yp1)
-            Xp2 = Xf + Diff1DCom.Rlength(K) : Yp2 = 0
-            Call Diff1DCom.XYCalc(Xp2, Yp2)
+            Xp1 = Xf : Yp1 = WidthL
+            Call XYCalc(Xp1, Yp1)
+            Xp2 = Xf + Rlength(K) : Yp2 = 0
+            Call XYCalc(Xp2, Yp2)
             dxL = Xp2 - Xp1 : dyL = Yp2 - Yp1
 
             '   *** 作画エリアの四隅の座標 ***
 
-            Diff1DCom.Xdraw(1) = Xp1 : Diff1DCom.Ydraw(1) = Yp1    '左上
-            Diff1DCom.Xdraw(2) = Xp2 : Diff1DCom.Ydraw(2) = Yp1    '右上
-            Diff1DCom.Xdraw(3) = Xp2 : Diff1DCom.Ydraw(3) = Yp2    '右下
-            Diff1DCom.Xdraw(4) = Xp1 : Diff1DCom.Ydraw(4) = Yp2    '左下
+            Xdraw(1) = Xp1 : Ydraw(1) = Yp1    '左上
+            Xdraw(2) = Xp2 : Ydraw(2) = Yp1    '右上
+            Xdraw(3) = Xp2 : Ydraw(3) = Yp2    '右下
+            Xdraw(4) = Xp1 : Ydraw(4) = Yp2    '左下
 
             '   *** 層毎の作画エリアの塗り潰し ***
             Select Case (K - 1) Mod 7
-                Case 1 + 0 * 7                       '2,9, ...層
-                    Call Diff1DCom.PaintExe(gr, 4, Color.LightBlue, 0)
-                Case 2 + 0 * 7                       '3,10, ...層
-                    Call Diff1DCom.PaintExe(gr, 4, Color.LightGreen, 0)
-                Case 3 + 0 * 7                       '4,11, ...層
-                    Call Diff1DCom.PaintExe(gr, 4, Color.LightCyan, 0)
-                Case 4 + 0 * 7                       '5,12, ...層
-                    Call Diff1DCom.PaintExe(gr, 4, Color.LightPink, 0)
-                Case 5 + 0 * 7                       '6,13, ...層
-                    Call Diff1DCom.PaintExe(gr, 4, Color.LightYellow, 0)
-                Case 6 + 0 * 7                       '7,14, ...層
-                    Call Diff1DCom.PaintExe(gr, 4, Color.LightGray, 0)
+                Case 1                               '2,9, ...層
+                    Call PaintExe(gr, 4, Color.LightBlue, 0)
+                Case 2                               '3,10, ...層
+                    Call PaintExe(gr, 4, Color.LightGreen, 0)
+                Case 3                               '4,11, ...層
+                    Call PaintExe(gr, 4, Color.LightCyan, 0)
+                Case 4                               '5,12, ...層
+                    Call PaintExe(gr, 4, Color.LightPink, 0)
+                Case 5                               '6,13, ...層
+                    Call PaintExe(gr, 4, Color.LightYellow, 0)
+                Case 6                               '7,14, ...層
+                    Call PaintExe(gr, 4, Color.LightGray, 0)
             End Select
             gr.DrawRectangle(Pens.Black, Xp1, Yp1, dxL, dyL)
 
             '   *** 区分境界の母線を表示する
-            Al = Diff1DCom.Rlength(K) / Diff1DCom.Mesh(K)
+            Al = Rlength(K) / Mesh(K)
             ' Mesh(K) cells need Mesh(K)-1 inner lines, so Mesh(K)=1 draws none. For example,
             ' Rlength 3 with Mesh 6 gives Al=0.5.
-            For i = 1 To Diff1DCom.Mesh(K) - 1
-                Xp1 = Xf + Al * i : Yp1 = Diff1DCom.WidthL
-                Call Diff1DCom.XYCalc(Xp1, Yp1)
+            For i = 1 To Mesh(K) - 1
+                Xp1 = Xf + Al * i : Yp1 = WidthL
+                Call XYCalc(Xp1, Yp1)
                 Xp2 = Xp1 : Yp2 = 0
-                Call Diff1DCom.XYCalc(Xp2, Yp2)
+                Call XYCalc(Xp2, Yp2)
                 gr.DrawLine(Pens.Black, Xp1, Yp1, Xp1, Yp2)
             Next i
-            Xf = Xf + Diff1DCom.Rlength(K)
+            Xf = Xf + Rlength(K)
         Next K
         fo.Dispose()
         br.Dispose()
@@ -328,9 +328,9 @@ Public Class Diff1DDraw
         Dim font1 As New Font("ＭＳ ゴシック", 12)
         Dim font2 As New Font("ＭＳ ゴシック", 10)
         Dim brush As Brush = New SolidBrush(Color.Black)
-        gr.DrawString(Diff1DCom.Title, font1, brush, 20, 20)
+        gr.DrawString(Title, font1, brush, 20, 20)
         ' With only one layer, that layer is labelled as all layers.
-        If Klayer = 0 Or Diff1DCom.NL = 1 Then
+        If Klayer = 0 Or NL = 1 Then
             s = "    全層作画"
         Else
             s = "    作画の層番号：" + Str(Klayer)
@@ -346,18 +346,17 @@ Public Class Diff1DDraw
     '*****************************************
     Private Sub Diff1DDraw_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        Diff1DCom.Xmouse = New Single(2) {}
-        Diff1DCom.Ymouse = New Single(2) {}
+        ReDim Xmouse(2), Ymouse(2)
         ' Kscreen 0 fills the working area; 1 is the fixed 800x580 window.
-        If Diff1DCom.Kscreen = 0 Then                           '通常画面
+        If Kscreen = 0 Then                                     '通常画面
             DesktopBounds = Screen.PrimaryScreen.WorkingArea
             PictureBox1.Size = New Size(ClientSize.Width - 184, ClientSize.Height - 94)
         Else                                                    '800ｘ580固定画面
             SetDesktopBounds(0, 0, 800, 580)
             PictureBox1.Size = New Size(600, 450)
         End If
-        Label1.Text = Diff1DCom.Title
-        Label2.Text = "層の数：" + Str(Diff1DCom.NL)
+        Label1.Text = Title
+        Label2.Text = "層の数：" + Str(NL)
         Klayer = 0
         TextBox1.Text = Str(Klayer)
         Call DrawAreaSet()
