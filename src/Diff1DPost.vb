@@ -6,10 +6,10 @@ Public Class Diff1DPost
         Dim fid1 As IO.StreamReader
         Dim k As Integer
 
-        fid1 = New IO.StreamReader(Diff1DCom.Fy)
+        fid1 = New IO.StreamReader(Fy)
         buf = fid1.ReadLine
-        Diff1DCom.Title = fid1.ReadLine
-        Diff1DCom.CalcRes = Diff1DCom.Title
+        Title = fid1.ReadLine
+        CalcRes = Title
 
         Do
             buf = fid1.ReadLine
@@ -19,22 +19,22 @@ Public Class Diff1DPost
             MsgBox("結果データファイルを読み込めません！", , "ファイルエラー")
             Exit Sub
         End If
-        Diff1DCom.CalcRes = Diff1DCom.CalcRes & Diff1DCom.Cr & buf
+        CalcRes = CalcRes & Cr & buf
 
 
         For k = 1 To 4
             buf = fid1.ReadLine
-            Diff1DCom.CalcRes = Diff1DCom.CalcRes & Diff1DCom.Cr & buf
+            CalcRes = CalcRes & Cr & buf
         Next k
 
-        Diff1DCom.CalcRes = Diff1DCom.CalcRes & Diff1DCom.Cr
+        CalcRes = CalcRes & Cr
 
         fid1.Close()
         '
-        buf = Diff1DCom.CalcRes & Diff1DCom.Cr & Diff1DCom.Cr & "クリップボードにコピーしますか？"
+        buf = CalcRes & Cr & Cr & "クリップボードにコピーしますか？"
         If MsgBox(buf, MsgBoxStyle.YesNo, "解析結果の主要値表示") = MsgBoxResult.Yes Then
 
-            Clipboard.SetData(DataFormats.Text, Diff1DCom.CalcRes)
+            Clipboard.SetData(DataFormats.Text, CalcRes)
         End If
     End Sub
     '
@@ -52,7 +52,7 @@ Public Class Diff1DPost
         '
         buf = ""
 
-        fid1 = New IO.StreamReader(Diff1DCom.Fy)
+        fid1 = New IO.StreamReader(Fy)
         Do
             buf = fid1.ReadLine
         Loop Until buf = "＜最低・最高濃度データ＞" Or buf Is Nothing
@@ -75,7 +75,7 @@ Public Class Diff1DPost
         ' A highest concentration of 0 has no magnitude, so it takes the unit xdk itself.
         If xdk1 = 0 Then xdk1 = xdk
         '１０のべき乗指数、下部桁数設定
-        Diff1DCom.RoundPrep(kind, nx, xdk1)
+        RoundPrep(kind, nx, xdk1)
 
         ' KfileOK is set to 1 only by the FileOk handlers, so clearing it before the dialog lets
         ' the code below tell a confirmed choice from a cancel.
@@ -85,7 +85,7 @@ Public Class Diff1DPost
         SaveFileDialog1.FilterIndex = 2
         ' The default target is the result file that is being read, so fyy often names the same
         ' file as Diff1DCom.Fy.
-        SaveFileDialog1.FileName = Diff1DCom.Fy
+        SaveFileDialog1.FileName = Fy
         '
         SaveFileDialog1.CreatePrompt = True
         SaveFileDialog1.OverwritePrompt = True
@@ -96,8 +96,8 @@ Public Class Diff1DPost
         If KfileOK > 0 Then
             ' Rounded lines go to a work file first because the source may be the very file chosen
             ' as output; only after it has been fully read is the target replaced.
-            fxx = Diff1DCom.DirOpen & "ResFileBuf.dat"
-            ResFileMakeU(Diff1DCom.Fy, fxx, kind, nx)
+            fxx = DirOpen & "ResFileBuf.dat"
+            ResFileMakeU(Fy, fxx, kind, nx)
             ' File.Copy without the overwrite flag throws if the target exists, so it is deleted
             ' first.
             If IO.File.Exists(fyy) = True Then
@@ -120,14 +120,14 @@ Public Class Diff1DPost
         Dim xdk As Single
         Dim IL As Integer
 
-        If Diff1DCom.NL > 1 Then
+        If NL > 1 Then
             buf = fid2.ReadLine  '点濃度文字データの出力
             fid1.WriteLine(buf)
-            For IL = 2 To Diff1DCom.NL
+            For IL = 2 To NL
                 buf = fid2.ReadLine
                 d = buf.Split(","c)
                 xdk = CSng(d(1))
-                Diff1DCom.RoundTreat(kind, nx, xdk)
+                RoundTreat(kind, nx, xdk)
                 buf = d(0) & ",  " & Str(xdk)
                 fid1.WriteLine(buf)
             Next IL
@@ -160,7 +160,7 @@ Public Class Diff1DPost
             Loop Until buf1 = "［入力データファイル］"
             '
             '
-            If Diff1DCom.Mstat = 0 Then
+            If Mstat = 0 Then
                 '
                 '====================== 定常の場合 ============================
                 '
@@ -171,21 +171,21 @@ Public Class Diff1DPost
                 buf = fid2.ReadLine
                 d = buf.Split(","c)
                 xdk = CSng(d(2))
-                Diff1DCom.RoundTreat(kind, nx, xdk)
+                RoundTreat(kind, nx, xdk)
                 ' The second field is rewritten as a fixed 1 here and as 2 on the exit line; only the
                 ' concentration field is rounded.
                 buf = d(0) & ",   1,  " & Str(xdk)
                 fid1.WriteLine(buf)
-                For IL = 1 To Diff1DCom.NL
+                For IL = 1 To NL
                     For nm = 1 To 2
                         buf = fid2.ReadLine
                         fid1.WriteLine(buf)
                     Next nm
-                    For n1 = 1 To Diff1DCom.Mesh(IL)
+                    For n1 = 1 To Mesh(IL)
                         buf = fid2.ReadLine
                         d = buf.Split(","c)
                         xdk = CSng(d(1))
-                        Diff1DCom.RoundTreat(kind, nx, xdk)
+                        RoundTreat(kind, nx, xdk)
                         buf = "  " & Str(n1) & ",  " & Str(xdk)
                         fid1.WriteLine(buf)
                     Next n1
@@ -193,7 +193,7 @@ Public Class Diff1DPost
                 buf = fid2.ReadLine
                 d = buf.Split(","c)
                 xdk = CSng(d(2))
-                Diff1DCom.RoundTreat(kind, nx, xdk)
+                RoundTreat(kind, nx, xdk)
                 buf = d(0) & ",   2,  " & Str(xdk)
                 fid1.WriteLine(buf)
                 ResLayerBound(fid2, fid1, kind, nx)
@@ -208,7 +208,7 @@ Public Class Diff1DPost
                     buf = fid2.ReadLine
                     d = buf.Split(","c)
                     xdk = CSng(d(1))
-                    Diff1DCom.RoundTreat(kind, nx, xdk)
+                    RoundTreat(kind, nx, xdk)
                     buf = d(0) & ",  "
                     ' Fields are padded to fixed columns 12, 32 and 46; Space raises an error if the
                     ' text so far is already longer than the column.
@@ -232,7 +232,7 @@ Public Class Diff1DPost
                 kk1 = CInt(d(1))
                 kk2 = CInt(d(3))
                 '二分間隔時間の出力
-                If Diff1DCom.Nstep > 1 Then
+                If Nstep > 1 Then
                     ' With kk1 = 7 and kk2 = 4: L2 = 3 and 7 \ 4 = 1, so kk2 becomes 2 (cycles 4 and
                     ' 7). When Nstep is 1 or less, kk2 keeps the value read from the file.
                     L2 = kk1 Mod kk2
@@ -254,7 +254,7 @@ Public Class Diff1DPost
                     If n1 = 0 Then
                         n2 = 1
                     Else
-                        n2 = Diff1DCom.Nstep
+                        n2 = Nstep
                     End If
                     '
                     For nm = 1 To n2
@@ -263,20 +263,20 @@ Public Class Diff1DPost
                         buf = fid2.ReadLine  ' 初期供給濃度データをファイルから読む（文字）
                         d = buf.Split(","c)
                         xdk = CSng(d(2))   '供給濃度データに端数処理
-                        Diff1DCom.RoundTreat(kind, nx, xdk)
+                        RoundTreat(kind, nx, xdk)
                         buf = d(0) & ",   1,  " & Str(xdk) ' 初期供給濃度データに端数処理
                         fid1.WriteLine(buf)  ' 濃度端数結果のファイル出力
-                        For IL = 1 To Diff1DCom.NL
+                        For IL = 1 To NL
 
                             For ih = 1 To 2
                                 buf = fid2.ReadLine  '濃度分布の上２行をファイルから読む文字）
                                 fid1.WriteLine(buf)
                             Next ih
-                            For im = 1 To Diff1DCom.Mesh(IL)
+                            For im = 1 To Mesh(IL)
                                 buf = fid2.ReadLine  '１行分の濃度分布をファイルから読む（文字）
                                 d = buf.Split(","c)
                                 xdk = CSng(d(1))
-                                Diff1DCom.RoundTreat(kind, nx, xdk)  '１行分の濃度分布に端数処理
+                                RoundTreat(kind, nx, xdk)  '１行分の濃度分布に端数処理
                                 buf = "  " & Str(im) & ",  " & Str(xdk) ' 濃度端数のデータファイル出力
                                 fid1.WriteLine(buf)
                             Next im
@@ -284,7 +284,7 @@ Public Class Diff1DPost
                         buf = fid2.ReadLine  '点濃度データと流出濃度データをファイルから読む文字）
                         d = buf.Split(","c)
                         xdk = CSng(d(2))
-                        Diff1DCom.RoundTreat(kind, nx, xdk)  '濃度の端数処理
+                        RoundTreat(kind, nx, xdk)  '濃度の端数処理
                         buf = d(0) & ",   2,  " & Str(xdk)
                         fid1.WriteLine(buf)  ' 濃度の端数データ出力
                         ResLayerBound(fid2, fid1, kind, nx)
@@ -301,7 +301,7 @@ Public Class Diff1DPost
                     buf = fid2.ReadLine
                     d = buf.Split(","c)
                     xdk = CSng(d(1))
-                    Diff1DCom.RoundTreat(kind, nx, xdk)
+                    RoundTreat(kind, nx, xdk)
                     buf = d(0) & ",  "
                     buf = buf & Space(12 - Len(buf)) & Str(xdk) & ",  "
                     '
@@ -373,7 +373,7 @@ Public Class Diff1DPost
             End If
         Next k
         ' Slide show mode (KindPost 2) needs time steps, so it is refused for a steady run.
-        If Diff1DCom.KindPost = 2 And Diff1DCom.Mstat = 0 Then
+        If KindPost = 2 And Mstat = 0 Then
             buf = "定常解析で等濃度線図スライドショーは選択できません！"
 
             MsgBox(buf, , "選択エラー")
@@ -381,7 +381,7 @@ Public Class Diff1DPost
         End If
         iend = 0
         Try
-            Diff1DCom.DfileInputU(Diff1DCom.Fm)
+            DfileInputU(Fm)
         Catch ex As Exception
             iend = -1
         End Try
@@ -393,23 +393,23 @@ Public Class Diff1DPost
             Exit Sub
         End If
         TmpFileOut()
-        Select Case Diff1DCom.KindPost
+        Select Case KindPost
             Case 3
                 ResDataTreat()
             Case 4
                 ResDataKeyDisp()
             Case Else
                 '
-                ReDim Diff1DCom.KstartL(Diff1DCom.NL)
-                ReDim Diff1DCom.ConcLB(Diff1DCom.NL)
+                ReDim KstartL(NL)
+                ReDim ConcLB(NL)
                 Dim k1 As Integer = 1
                 Nall = 0
-                For k = 1 To Diff1DCom.NL
+                For k = 1 To NL
                     KstartL(k) = k1
-                    Nall += Diff1DCom.Mesh(k)
-                    k1 += Diff1DCom.Mesh(k)
+                    Nall += Mesh(k)
+                    k1 += Mesh(k)
                 Next
-                ReDim Diff1DCom.Tu(Nall)
+                ReDim Tu(Nall)
                 Dim F As Diff1DPos1 = New Diff1DPos1
                 F.Show()
         End Select
@@ -467,7 +467,7 @@ Public Class Diff1DPost
     Private Sub Diff1DPost_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Dim fx As String = ""
 
-        Select Case Diff1DCom.KindPost
+        Select Case KindPost
             Case 3
                 Label1.Text = "解析結果の端数処理"
             Case 4
@@ -479,10 +479,10 @@ Public Class Diff1DPost
         If Fm = "" Then
             TmpFileIn()
         End If
-        TextBox1.Text = Diff1DCom.Fm
+        TextBox1.Text = Fm
         ' A result name is derived only when none is set, so a name the user picked earlier is
         ' kept.
-        If Fm <> "" And Diff1DCom.Fy = "" Then
+        If Fm <> "" And Fy = "" Then
             FileName(Fm, fx)
             Fy = fx & ".rep"
         End If
