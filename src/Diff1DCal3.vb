@@ -528,7 +528,7 @@ Public Class Diff1DCal3
             ' TsurfCalc can read ConcSurf(kb) as a fallback, so it has to run before ConcSurf(kb)
             ' is overwritten on the next line.
             TsurfCalc(kb, istep, concs)
-            ConcSurf(kb) = CSng(concs)
+            ConcSurf(kb) = concs
         Next
         '   層間濃度の計算
         If NL > 1 Then
@@ -546,9 +546,9 @@ Public Class Diff1DCal3
                 dconc = difp / DxL(km)
                 atd = difmb + dconc
                 If atd <> 0.0# Then
-                    ConcLB(km) = CSng((difmb * concp + dconc * concb) / atd)
+                    ConcLB(km) = (difmb * concp + dconc * concb) / atd
                 Else
-                    ConcLB(km) = CSng(0.5# * (concp + concb))
+                    ConcLB(km) = 0.5# * (concp + concb)
                 End If
             Next
         End If
@@ -570,7 +570,7 @@ Public Class Diff1DCal3
         '   境界面の表面濃度の計算
         For kb = 1 To 2
             TsurfCalcS(kb, concs)
-            ConcSurf(kb) = CSng(concs)
+            ConcSurf(kb) = concs
         Next
         '   層間濃度の計算
         If NL > 1 Then
@@ -588,9 +588,9 @@ Public Class Diff1DCal3
                 dconc = difp / DxL(km)
                 atd = difmb + dconc
                 If atd <> 0.0# Then
-                    ConcLB(km) = CSng((difmb * concp + dconc * concb) / atd)
+                    ConcLB(km) = (difmb * concp + dconc * concb) / atd
                 Else
-                    ConcLB(km) = CSng(0.5# * (concp + concb))
+                    ConcLB(km) = 0.5# * (concp + concb)
                 End If
             Next
         End If
@@ -608,10 +608,10 @@ Public Class Diff1DCal3
         Dim k As Integer
         Dim burf, dlimit As Single
 
-        dlimit = CSng(0.1 * DconcMax)
+        dlimit = 0.1 * DconcMax
         dconc = 0.0
         For k = 1 To Nall
-            burf = CSng(Math.Abs(Tf(k) - Tu(k)))
+            burf = Math.Abs(Tf(k) - Tu(k))
             If burf > dconc Then dconc = burf
         Next
         If dconc > dlimit Then
@@ -651,7 +651,7 @@ Public Class Diff1DCal3
         WriteLine(FN, "行番号、右辺値")
         For k = 1 To Nall
             afile = Str(k)
-            real1 = CSng(Tf(k))
+            real1 = Tf(k)
             afile = afile & ",  " & Str(real1)
             PrintLine(FN, afile)
         Next
@@ -834,7 +834,7 @@ Public Class Diff1DCal3
                 ' Dx²/(largest D in the layer's table); DtimeU keeps the smallest of these over
                 ' all layers. Example: Dx = 0.01 and D = 1E-9 give 1E5. It caps the step only when
                 ' KindDtimeU > 0.
-                diffm = CSng(Dx2L(k) / difbm)
+                diffm = Dx2L(k) / difbm
                 If k = 1 Or diffm < DtimeU Then
                     DtimeU = diffm
                 End If
@@ -1248,7 +1248,7 @@ Public Class Diff1DCal3
 
         '   拡散解析結果の出力（定常解析結果）
 
-        Dim k, jp As Integer
+        Dim k As Integer
         Dim ast, astt, zmsg2 As String
 
         SwK.WriteLine("＜最低・最高濃度データ＞")
@@ -1271,7 +1271,6 @@ Public Class Diff1DCal3
             '     値
             zmsg2 = zmsg2 & Space(12 - Len(zmsg2)) & Str(ConcRange(k)) & ",  "
             '     層番号
-            jp = LConcRange(k)
             zmsg2 = zmsg2 & Space(32 - Len(zmsg2)) & Str(LConcRange(k)) & ",  "
             '     メッシュ番号
             If KConcRange(k) = -2 Then
@@ -1294,7 +1293,7 @@ Public Class Diff1DCal3
 
         '   拡散解析結果の出力（時系列解析結果）
 
-        Dim k, jp As Integer
+        Dim k As Integer
         Dim ast, astt, zmsg2 As String
 
         SwK.WriteLine("＜最低・最高濃度データ＞")
@@ -1317,7 +1316,6 @@ Public Class Diff1DCal3
             '     値
             zmsg2 = zmsg2 & Space(12 - Len(zmsg2)) & Str(ConcRange(k)) & ",  "
             '     層番号
-            jp = LConcRange(k)
             zmsg2 = zmsg2 & Space(32 - Len(zmsg2)) & Str(LConcRange(k)) & ",  "
             '     メッシュ番号
             If KConcRange(k) = -2 Then
@@ -1692,7 +1690,7 @@ Public Class Diff1DCal3
             Solver2(kd, Nall)
             '       拡散計算結果の取得（定常）
             For k = 1 To Nall
-                Tu(k) = CSng(Tf(k))
+                Tu(k) = Tf(k)
             Next
             '   境界面の表面濃度および層間濃度を計算する
             BoundCalcS()
@@ -1711,7 +1709,7 @@ Public Class Diff1DCal3
                 For k = 1 To Nstep
                     timex = timex + TimeStep(k)
                 Next
-                imax = CSng(Ncycle * timex)
+                imax = Ncycle * timex
                 rref1 = (Fw2 - Fw1) / imax
             End If
             kv = 0
@@ -1770,7 +1768,7 @@ Public Class Diff1DCal3
                     End If
                     '           拡散計算結果の取得
                     For k = 1 To Nall
-                        Tu(k) = CSng(Tf(k))
+                        Tu(k) = Tf(k)
                     Next
                     ' kb is also used below as the output flag; here it holds the ConvCheck
                     ' result.
@@ -1789,7 +1787,7 @@ Public Class Diff1DCal3
                 tspanb = TimeNew
                 '         基準時刻に達した場合の処理
                 If TimeNew > 0.9999 * timee Then
-                    TimeNew = CSng(timee)
+                    TimeNew = timee
                     If Nstep = 1 Then
                         kb = 1
                     Else
@@ -1816,8 +1814,8 @@ Public Class Diff1DCal3
                     If Nstep = 1 Then
                         concpx = kv
                     Else
-                        rref3 = CSng(timee - concpx)
-                        concpx = CSng(timee)
+                        rref3 = timee - concpx
+                        concpx = timee
                     End If
                     '           　メッシュ幅固定
                     If Nstep = 1 Then
@@ -1844,7 +1842,7 @@ Public Class Diff1DCal3
                     Else
                         Fw1 = Fw1 + rref3 * rref1
                     End If
-                    ProgressBar1.Value = CInt(100 * Fw1 / Fw2)
+                    ProgressBar1.Value = 100 * Fw1 / Fw2
                     '               　メッシュ幅固定
                     If Nstep = 1 Then
                         kv = kv + 1
@@ -1898,9 +1896,9 @@ Public Class Diff1DCal3
                         ' the step takes exactly that remainder so no sliver is left. Example:
                         ' timexx 10 and timerem 10.005 give Dtime = 10.005.
                         If timerem < 1.001 * timexx Then
-                            Dtime = CSng(timerem)
+                            Dtime = timerem
                         Else
-                            Dtime = CSng(timexx)
+                            Dtime = timexx
                         End If
                     Else
                         timec = Now()

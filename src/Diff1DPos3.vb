@@ -857,7 +857,7 @@ Lab999:
         Dim timew0 As DateTime
 
 
-        TimeWait = CSng(Val(TextBox1.Text))
+        TimeWait = Val(TextBox1.Text)
 
         Button1.Enabled = False
         Button1.Visible = False
@@ -1103,7 +1103,7 @@ Lab30:
 
         kslide = 0
 
-        TimeWait = CSng(Val(TextBox1.Text))
+        TimeWait = Val(TextBox1.Text)
 
         Button1.Enabled = False
         Button1.Visible = False
