@@ -232,8 +232,8 @@ Public Class Diff1DPos3
         Dim f1 As New Font("ＭＳ ゴシック", 10, FontStyle.Bold)
         Dim sbrush As Brush = New SolidBrush(Color.Black)
         Dim kl As Integer
-        Dim resolx, resoly, Lessly, Lessy As Single
-        Dim alfx, alfy, Lessall, jrate As Single
+        Dim resolx, resoly, Width0, Height0 As Single
+        Dim alfx, alfy, Wtot, Htot As Single
         Dim zmax, zmin As Single
 
         If Nstep = 1 Then
@@ -253,17 +253,17 @@ Public Class Diff1DPos3
 
         resolx = gr.DpiX
         resoly = gr.DpiY
-        Lessly = Xupper - Xlower
-        Lessy = Yupper - Ylower
+        Width0 = Xupper - Xlower
+        Height0 = Yupper - Ylower
         Cfix = resoly / resolx
 
-        Lessall = 0.0
+        Wtot = 0.0
         For kl = KL1 To KL2
-            Lessall = Lessall + Rlength(kl)
+            Wtot = Wtot + Rlength(kl)
         Next
-        jrate = WidthL
-        alfx = Lessly / Lessall
-        alfy = Lessy / jrate
+        Htot = WidthL
+        alfx = Width0 / Wtot
+        alfy = Height0 / Htot
 
 
         ' The smaller fit wins. E.g. 520 px over length 2 gives 260 and 370 px over width 1 gives
@@ -451,7 +451,7 @@ Lab999:
         Dim s1 As String
         Dim f1 As New Font("ＭＳ ゴシック", 10, FontStyle.Bold)
         Dim rlen() As Single
-        Dim ypbase, zc, jrate As Single
+        Dim ypbase, zc, dZ As Single
         Dim Dxcolorfill, Dycolorfill, Xrectu, XrectL, Xrect1, Xrect2, Ycolorfill, jsize As Single
         Dim dxrect, xdivold, xstart, xsave, yi, yj, yrate As Single
         Dim x0old, y0old As Single
@@ -469,7 +469,7 @@ Lab999:
         ReDim rlen(NL)
         ReDim xdiv(NL, MeshMax)
 
-        jrate = z2 - z1
+        dZ = z2 - z1
 
         'draw line of scale
 
@@ -490,7 +490,7 @@ Lab999:
         ' legend must come before the elements. The top level is set to z2 exactly. E.g. 0 to 10
         ' in 4 divisions gives levels 0, 2.5, 5, 7.5, 10 and colour indices 0, 128, 256, 383, 511.
         For kred = 0 To ndiv
-            If kred < ndiv Then zc = z1 + jrate * kred / ndiv Else zc = z2
+            If kred < ndiv Then zc = z1 + dZ * kred / ndiv Else zc = z2
             Zstd(kred) = zc
             Kstd(kred) = CInt(511 * kred / ndiv)
             ColorSet(Kstd(kred), colorx)
