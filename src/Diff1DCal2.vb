@@ -62,8 +62,8 @@ Public Class Diff1DCal2
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         '前のフォームへ
-        Dim MainForm As New Diff1DCalc
-        MainForm.Show()
+        Dim Diff1DCalcForm As New Diff1DCalc
+        Diff1DCalcForm.Show()
         Me.Close()
     End Sub
 

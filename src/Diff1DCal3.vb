@@ -1457,14 +1457,14 @@ Public Class Diff1DCal3
     Private Sub TimConv(ByRef tima As String, ByVal rsec As Single)
 
         '   計算残時間の定型表示
-        Dim ta As Single
-        Dim ap As Single
+        Dim hour As Single
+        Dim min As Single
 
-        ta = Int(rsec / 3600)
-        rsec = rsec - ta * 3600
-        ap = Int(rsec / 60)
-        rsec = rsec + 1 - ap * 60
-        tima = Str(ta) & "h" & Str(ap) & "min" & Str(CInt(rsec)) & "s"
+        hour = Int(rsec / 3600)
+        rsec = rsec - hour * 3600
+        min = Int(rsec / 60)
+        rsec = rsec + 1 - min * 60
+        tima = Str(hour) & "h" & Str(min) & "min" & Str(CInt(rsec)) & "s"
 
     End Sub
     ''' <summary>
@@ -1634,7 +1634,7 @@ Public Class Diff1DCal3
 
         Dim afile, tima As String
         Dim kv, jp, ksa, jh, jt, mb, ksr, kd, jd, k, kb, kp As Integer
-        Dim realp, rref1, rref3, concpx, imax, telsd As Single
+        Dim realp, rref1, rref3, rmesh, imax, telsd As Single
         Dim timea As Date
         Dim timeb As Date
         Dim timec As Date
@@ -1812,10 +1812,10 @@ Public Class Diff1DCal3
                     ' simulated time since the last output, and rref3 * rref1 turns that into
                     ' percent.
                     If Nstep = 1 Then
-                        concpx = kv
+                        rmesh = kv
                     Else
-                        rref3 = timee - concpx
-                        concpx = timee
+                        rref3 = timee - rmesh
+                        rmesh = timee
                     End If
                     '           　メッシュ幅固定
                     If Nstep = 1 Then
@@ -1834,7 +1834,7 @@ Public Class Diff1DCal3
                         telsd = TimeLap(timea, timeb)
                     End If
                     '             経過表示
-                    ReqTime(concpx, imax, timex, telsd)
+                    ReqTime(rmesh, imax, timex, telsd)
                     '               　メッシュ幅固定
                     If Nstep = 1 Then
                         Fw1 = Fw1 + rref1

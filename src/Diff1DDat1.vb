@@ -189,8 +189,8 @@ Public Class Diff1DDat1
         If ret = vbYes Then
             InOut = 1
             'ファイル保存モジュールへ飛んで処理する
-            Dim PrintFile As New AnalDat6
-            PrintFile.Show()
+            Dim AnalDat6Form As New AnalDat6
+            AnalDat6Form.Show()
             Close()
         End If
     End Sub

@@ -170,8 +170,8 @@ Public Class Diff1DDat3
 
             InitDisp()
         Else
-            Dim SeekF As New Diff1DDat4
-            SeekF.Show()
+            Dim Diff1DDat4Form As New Diff1DDat4
+            Diff1DDat4Form.Show()
             Close()
         End If
 
@@ -179,8 +179,8 @@ Public Class Diff1DDat3
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 
-        Dim SeekF As New Diff1DDat1
-        SeekF.Show()
+        Dim Diff1DDat1Form As New Diff1DDat1
+        Diff1DDat1Form.Show()
         Close()
 
     End Sub
