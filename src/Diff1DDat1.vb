@@ -2,7 +2,7 @@ Public Class Diff1DDat1
     Dim NLb, Nmatb, Nstepb As Integer
 
     Private Sub BoundChange()
-        'Sub P-26 境界条件の入力画面（汎用タイプ） 
+        '境界条件データの設定
         Dim ib, KindLb(), KindRb(), Nba As Integer
         Dim TimeStepb() As Single, BoundDataLb(,) As Single, BoundDataRb(,) As Single
 
@@ -36,7 +36,7 @@ Public Class Diff1DDat1
     End Sub
 
     Private Sub LDatSet()
-        'SUB P-34 層データの設定  
+        '層データの設定
         Dim MeshB(), NumMatB(), il, im, mesh_max_B As Integer
         Dim RlengthB(), ConcInitB(,) As Single
 
@@ -69,7 +69,7 @@ Public Class Diff1DDat1
     End Sub
 
     Private Sub MDatSet()
-        'SUB P-35 物性値データの設定  
+        '物性値データの設定
         Dim ni, NMdivb(), Nma As Integer
         Dim ConcMatb(,) As Single, DiffMatb(,) As Single
 

@@ -12,7 +12,7 @@ Public Class Diff1DPos3
     ''' <summary>
     ''' Opens the file anew, so the search starts from the top; used for single-step moves.
     ''' </summary>
-    Private Sub CfileInp2(kset As Integer, fxx As String) 'procedure declaration	
+    Private Sub CfileInp2(kset As Integer, fxx As String)
         Dim sr As System.IO.StreamReader
         sr = New System.IO.StreamReader(fxx)
         CfileInp2SU(kset, sr)
@@ -76,7 +76,7 @@ Public Class Diff1DPos3
         End If
     End Sub
 
-    Private Sub CfileInp3(kcb As Integer, ksb As Integer, fxx As String) 'procedure declaration	
+    Private Sub CfileInp3(kcb As Integer, ksb As Integer, fxx As String)
         Dim sr As System.IO.StreamReader
         sr = New System.IO.StreamReader(fxx)
         CfileInp3SU(kcb, ksb, sr)
@@ -138,7 +138,7 @@ Public Class Diff1DPos3
         End If
     End Sub
 
-    Private Sub ColorSet(kdiv As Integer, ByRef colorx As Color) 'procedure declaration	
+    Private Sub ColorSet(kdiv As Integer, ByRef colorx As Color)
         'colorfilling color set (B-Y culor)
 
         Dim k As Integer
@@ -166,7 +166,7 @@ Public Class Diff1DPos3
     ''' is then left unchanged.
     ''' </summary>
     Private Sub DivSet(ByRef Kstart As Integer, ByRef kend As Integer, _
-            ndiv As Integer, zmax As Single, zmin As Single) 'procedure declaration	
+            ndiv As Integer, zmax As Single, zmin As Single)
         'color division set for drawing
 
         'parameters	
@@ -278,7 +278,7 @@ Public Class Diff1DPos3
 
     Private Sub ElemDraw(ByRef gr As Graphics, kstart As Integer, _
         kend As Integer, ndiv As Integer, yi As Single, yj As Single, _
-        zmax As Single, zmin As Single) 'procedure declaration	
+        zmax As Single, zmin As Single)
 
 
 
@@ -744,7 +744,7 @@ Lab999:
         'InitializeComponent() 呼び出しの後で初期化を追加
     End Sub
 
-    Private Sub SectDraw(ByRef gr As Graphics, xdivold As Single, xdiv As Single, yi As Single, yj As Single, colorx As Color) 'procedure declaration	
+    Private Sub SectDraw(ByRef gr As Graphics, xdivold As Single, xdiv As Single, yi As Single, yj As Single, colorx As Color)
 
         Xdraw(1) = xdivold
         Xdraw(2) = xdiv
@@ -763,7 +763,7 @@ Lab999:
     ''' kh is -1 and the caller must stop.
     ''' </summary>
     Private Sub SfileName(fb As String, ByRef fxb As String, _
-                           ByRef kh As Integer, knum As Integer) 'procedure declaration	
+                           ByRef kh As Integer, knum As Integer)
 
         Dim s0 As String
         kh = 0
@@ -811,7 +811,7 @@ Lab999:
         Return tl
     End Function
 
-    Private Sub WholeElem(ByRef gr As Graphics, colorx As Color, yi As Single, yj As Single) 'procedure declaration	
+    Private Sub WholeElem(ByRef gr As Graphics, colorx As Color, yi As Single, yj As Single)
 
         If Kcolorfill > 0 Then
             Xdraw(1) = Xbuf(1)
