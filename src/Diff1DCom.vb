@@ -56,14 +56,12 @@ Module Diff1DCom
             str1 = sr.ReadLine.Split(",")
             If str1(0) <> "プログラム名" Then
                 MsgBox("本ソフトのUTF-8データファイルとは違います！", , "データエラー")
-                sr.Close()
                 Exit Sub
             End If
             ' The first field identifies the file type. The second field tells apart data from related
             ' programs using the same layout.
             If str1(1) <> "Diffusion1D" Then '2番目の要素で類似ソフトを区別可能
                 MsgBox("データファイルが違います！", , "データエラー")
-                sr.Close()
                 Exit Sub
             End If
             'ヘッダー行２
